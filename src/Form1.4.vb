@@ -1,0 +1,569 @@
+Partial Public Class Form1
+    Inherits System.Windows.Forms.Form
+
+#Region "list vars"
+
+
+#End Region
+
+#Region "fix date"
+    Function FixDate(ByVal rawDate As String) As DateTime
+        Dim cnt As Integer
+        Dim currDate, fixedDate As DateTime
+        Dim tempDate, MMM, MM, yyyy, Time1, dd, tc As String
+        Dim letter As String
+        Dim HH_str, MM_str, SS_str As String
+        currDate = Now
+        fixedDate = currDate.AddDays(-3)
+
+        Dim numbers() As Char = {"0", "1", "2", "3", "4", "5", "6", "7", "8", "9"}
+        cnt = 0
+
+        Try
+
+            'Find the first occurance of a number
+            cnt = rawDate.IndexOfAny(numbers)
+            'Remove any characters before cnt
+            tempDate = rawDate.Remove(0, cnt)
+
+            'hack to get rid of broken "EST" strings
+            If tempDate.IndexOf("EST") > -1 Then tempDate = tempDate.Substring(0, tempDate.IndexOf("EST")) & "-0500"
+            If tempDate.IndexOf("CDT") > -1 Then tempDate = tempDate.Substring(0, tempDate.IndexOf("CDT")) & "-0500"
+
+            Try 'to pass the date string to CDate function
+                fixedDate = CDate(tempDate)
+            Catch ex As Exception
+                'if the date could not be passed, then fix it
+
+                'get the substrings - first is the day - second the year time zone etc.
+                MM = ""
+                yyyy = ""
+                MMM = ""
+                dd = ""
+                tc = ""
+                Time1 = ""
+                letter = ""
+                HH_str = ""
+                MM_str = ""
+                SS_str = ""
+                cnt = tempDate.IndexOf("jan", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "Jan"
+                End If
+                cnt = tempDate.IndexOf("feb", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "Feb"
+                End If
+                cnt = tempDate.IndexOf("mar", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "Mar"
+                End If
+                cnt = tempDate.IndexOf("apr", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "Apr"
+                End If
+                cnt = tempDate.IndexOf("may", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "May"
+                End If
+                cnt = tempDate.IndexOf("jun", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "Jun"
+                End If
+                cnt = tempDate.IndexOf("jul", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "Jul"
+                End If
+                cnt = tempDate.IndexOf("aug", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "Aug"
+                End If
+                cnt = tempDate.IndexOf("sep", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "Sep"
+                End If
+                cnt = tempDate.IndexOf("oct", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "Oct"
+                End If
+                cnt = tempDate.IndexOf("nov", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "Nov"
+                End If
+                cnt = tempDate.IndexOf("dec", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
+                If cnt > -1 Then
+                    MM = tempDate.Substring(0, cnt)
+                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    MMM = "Dec"
+                End If
+
+                'if invalid date then assign today's date
+                If MMM.Length = 0 Then
+                    currDate = Now
+                    MMM = currDate.Month
+                End If
+
+                MM = MM.Trim
+                yyyy = yyyy.Trim
+
+                'Grab the first two characters that are numeric (day)
+                For cnt = 0 To MM.Length - 1
+                    letter = MM.Substring(cnt, 1)
+                    If IsNumeric(letter) Then
+                        dd = dd & letter
+                    Else
+                        Exit For
+                    End If
+                Next
+                'check if the day is between 1 and 31
+                If Val(dd) < 1 Or Val(dd) > 31 Then dd = 1
+
+                'Find the first numeric location and save it as (cnt)
+                For cnt = 0 To yyyy.Length - 1
+                    If IsNumeric(yyyy.Substring(cnt, 1)) Then Exit For
+                Next
+                For cnt = cnt To yyyy.Length - 1
+                    letter = yyyy.Substring(cnt, 1)
+                    If IsNumeric(letter) Then
+                        'assign the year to tc
+                        tc = tc & letter
+                    Else
+                        Exit For
+                    End If
+                Next
+                If tc.Length = 2 Then tc = "20" & tc
+                'check if the year is between 1990 and 3000
+                If Val(tc) < 1990 Or Val(tc) > 3000 Then
+                    currDate = Now
+                    tc = currDate.Year
+                End If
+
+                cnt = yyyy.LastIndexOf(":")
+                If cnt > -1 Then
+                    letter = yyyy.Substring(cnt - 5)
+                    If letter.Length >= 8 Then
+                        HH_str = letter.Substring(0, 2)
+                        MM_str = letter.Substring(3, 2)
+                        SS_str = letter.Substring(6, 2)
+                        If (Val(HH_str) > 0 And Val(HH_str) < 25) And (Val(MM_str) > 0 And Val(MM_str) < 60) And (Val(SS_str) > 0 And Val(SS_str) < 60) Then
+                            Time1 = HH_str & ":" & MM_str & ":" & SS_str
+                        Else
+                            'return a valid time
+                            Time1 = "00:00:01"
+                        End If
+                    Else
+                        Time1 = "00:00:01"
+                    End If
+                Else
+                    Time1 = "00:00:01"
+                End If
+
+                tempDate = dd & " " & MMM & " " & tc & " " & Time1
+
+                fixedDate = CDate(tempDate)
+            End Try
+        Catch
+            'do nothing
+        End Try
+        Return fixedDate
+    End Function
+#End Region
+
+#Region "Security"
+    Function nxValidate(ByVal val_type As String) As Boolean
+
+        Dim bt_type, pr_type, asc_type As Integer
+        Dim computation As Integer
+        Dim check_val As Boolean
+        Dim myName As String
+        check_val = False
+        bt_type = 1
+        pr_type = 1
+        computation = 0
+        asc_type = 0
+        myName = My.Computer.Name
+        Try
+            computation = Asc(myName.ToString.Substring(myName.ToString.Length / 2, 1))
+            asc_type = (computation / 2)
+            If computation = asc_type * 2 Then
+                check_val = True
+            End If
+            bt_type = (Asc(myName.ToString.Substring(0, 1)) * 78) / 9
+            pr_type = (Asc(myName.ToString.Substring(myName.ToString.Length - 1, 1)) * 32) / 4
+            If val_type = "set" Then
+                My.Settings.nx_validate = check_val
+                My.Settings.nx_bt_type = bt_type
+                My.Settings.nx_pr_type = pr_type
+                My.Settings.Save()
+                Return True
+            ElseIf val_type = "check" Then
+                If My.Settings.nx_validate = check_val And My.Settings.nx_bt_type = bt_type And My.Settings.nx_pr_type = pr_type Then
+                    Return True
+                Else
+                    Return False
+                End If
+            End If
+        Catch
+        End Try
+        MsgBox("Warning! The unlock keys appear to be corrupted. You will need to unlock this copy again.", MsgBoxStyle.Exclamation, Nothing)
+        Return False
+    End Function
+#End Region
+
+#Region "retry Failed"
+    Function retryFailed(ByVal alNetcast As ArrayList) As ArrayList
+        Dim alRetry As New ArrayList
+        Dim cBytes As Integer
+        Dim cBuffer(0 To 20480) As System.Byte
+        Dim xNode As Xml.XmlNode
+        Dim str_scan As String
+        Dim lv_index As Integer
+        Dim alFixRetry As Object
+        Dim cnt As Integer
+        Dim webRq As Net.WebRequest
+        Dim webRp As Net.WebResponse
+        Dim IOS As IO.Stream
+        Dim foundProxy As System.Net.WebProxy
+        Dim fixNetcast, fixTitle As String
+        Dim str_length, cnt_fail As Long
+        Dim attCol As Xml.XmlAttributeCollection
+        Dim tNode As Xml.XmlNode
+        Dim xReader As Xml.XmlDocument
+        Dim xNodes As Xml.XmlNodeList
+
+        Dim retry As New Netcast_header
+        Dim nc_card As New Netcast_items
+        Dim sFilestream As IO.FileStream
+        Dim fsNetcasts As IO.StreamWriter
+        Dim ledg_ext As String
+        Dim cnt_item As Integer
+        Dim just_downloaded As Boolean
+        cBytes = 0
+        str_scan = ""
+        fixTitle = ""
+        fixNetcast = ""
+        cnt = 0
+        just_downloaded = False
+        alFixRetry = False
+        str_length = 0
+        cnt_fail = 0
+        cnt_item = 0
+        ledg_ext = ""
+        lv_index = 0
+        lblScanNext.Text = "Retrying Failed Items"
+        If alNetcast.Count = 0 Then
+            Return alNetcast
+        End If
+        For Each nc_card In alNetcast
+            alRetry.Add(nc_card)
+        Next
+        For cnt = 0 To alNetcast.Count - 1
+            nc_card = alNetcast.Item(cnt)
+            If nc_card.status.IndexOf("#SF") > -1 Then
+                alFixRetry = True
+                str_scan = ""
+                For Each retry In galHeader
+                    If retry.title.Equals(nc_card.netcast) Then
+                        str_scan = retry.netcast_url
+                        Exit For
+                    End If
+                Next
+
+                'if REMOVE was set then don't scan
+                If retry.activity_type.IndexOf("REMOVE") = -1 Then
+                    Try 'to get the xml file and read its contents
+
+                        webRq = Net.WebRequest.Create(str_scan)
+
+                        If proxy_port.Equals("No Proxy") = False Then
+                            foundProxy = New System.Net.WebProxy(proxy_addr & ":" & proxy_port, True)
+                            foundProxy.Credentials = New System.Net.NetworkCredential(proxy_uid, proxy_pwd)
+                            webRq.Proxy = foundProxy
+                        End If
+
+                        webRp = webRq.GetResponse
+                        IOS = webRp.GetResponseStream
+
+                        xReader = New Xml.XmlDocument
+                        xReader.XmlResolver = Nothing
+                        xReader.Load(IOS)
+                        sleep_do(500)
+
+                        xNodes = xReader.SelectNodes("rss/channel/item")
+
+                        just_downloaded = False
+                        For Each xNode In xNodes
+                            tNode = xNode.SelectSingleNode("title")
+                            fixTitle = System.Text.RegularExpressions.Regex.Replace(tNode.InnerText, "[\n]", "")
+                            fixTitle = System.Text.RegularExpressions.Regex.Replace(fixTitle, "[^\w\x20\.@-]", "")
+
+                            tNode = xNode.SelectSingleNode("pubDate")
+                            fixNetcast = tNode.InnerText
+
+                            If fixTitle.Equals(nc_card.title) And fixNetcast.Equals(nc_card.pub_date) Then
+                                tNode = xNode.SelectSingleNode("enclosure")
+                                attCol = tNode.Attributes
+                                tNode = attCol.Item("url")
+                                nc_card.file_name = tNode.Value
+                                If nc_card.file_name.ToLower.IndexOf(".mp3") <> -1 Then
+                                    If nc_card.file_name.ToLower.EndsWith(".mp3") = False Then
+                                        nc_card.file_name = nc_card.file_name.Substring(0, nc_card.file_name.ToLower.LastIndexOf(".mp3") + 4)
+                                    End If
+                                End If
+                                tNode = attCol.Item("length")
+                                If tNode.Value = "" Then
+                                    str_length = 0
+                                Else
+                                    str_length = tNode.Value
+                                End If
+                                If str_length < 1000 Then str_length = 3000000
+                                just_downloaded = True
+                                Exit For
+                            End If
+                        Next
+                        IOS.Close()
+                        webRp.Close()
+                    Catch ex As Exception
+                        str_scan = ex.ToString
+                    End Try
+
+                    If just_downloaded = True Then
+
+                        Try
+                            str_scan = nc_card.file_name
+
+                            nc_card.file_name = nc_card.file_name.Substring(nc_card.file_name.LastIndexOfAny("/""\") + 1)
+                            nc_card.file_name = System.Text.RegularExpressions.Regex.Replace(nc_card.file_name, "[\n\x5c\x2f\x3a\x2a\x3f\x22\x3c\x3f\x7c]", "")
+                            If nc_card.file_name.ToLower.EndsWith(".mp3") = True Then
+                                ledg_ext = ".mp3"
+                            End If
+
+                            If IO.File.Exists(path_netcasts & retry.title & "\" & nc_card.file_name) Then
+                                nc_card.file_name = Now()
+                                nc_card.file_name = System.Text.RegularExpressions.Regex.Replace(nc_card.file_name, "[\n\x5c\x2f\x3a\x2a\x3f\x22\x3c\x3f\x7c]", "")
+                                nc_card.file_name = nc_card.file_name & ledg_ext
+                            End If
+
+                            'lock the list before using it
+                            set_columns()
+
+                            Do While lock_list = True
+                                sleep_do(100)
+                            Loop
+                            lock_list = True
+
+                            'scroll list to show the current netcast
+                            getncItem = lv1.FindItemWithText("     " & nc_card.title)
+                            lv_index = lv1.Items.IndexOf(getncItem)
+                            getncItem.EnsureVisible()
+
+                            ledger_lines()
+                            ListScroll.Value = lv1.TopItem.Index
+
+                            getncItem_pos_y = getncItem.Position.Y
+                            progPanel.Top = lv1.GetItemRect(lv_index).Location.Y + lv1.Location.Y
+                            progPanel.Left = lv1.Location.X + lv1.Columns(0).Width + lv1.Columns(1).Width + lv1.Columns(2).Width + lv1.Columns(3).Width
+
+                            ProgressBar1.Value = 0
+                            lblProgress.Text = ""
+                            lv1.Update()
+
+                            'unlock the list
+                            lock_list = False
+                            Application.DoEvents()
+                        Catch
+                        End Try
+
+                        Try
+                            webRq = Net.WebRequest.Create(str_scan)
+
+                            If proxy_port.Equals("No Proxy") = False Then
+                                foundProxy = New System.Net.WebProxy(proxy_addr & ":" & proxy_port, True)
+                                foundProxy.Credentials = New System.Net.NetworkCredential(proxy_uid, proxy_pwd)
+                                webRq.Proxy = foundProxy
+                            End If
+
+                            webRp = webRq.GetResponse
+                            IOS = webRp.GetResponseStream
+
+                            sFilestream = New IO.FileStream(path_netcasts & retry.title & "\" & nc_card.file_name, IO.FileMode.CreateNew, IO.FileAccess.Write)
+
+                            cnt_fail = 0
+                            cBuffer.Initialize()
+                            progPanel.Visible = True
+                            Application.DoEvents()
+                            Do
+                                cBytes = IOS.Read(cBuffer, 0, 20480)
+                                If cBytes > 0 Then
+                                    sFilestream.Write(cBuffer, 0, cBytes)
+                                End If
+
+                                cnt_fail = cnt_fail + cBytes
+                                If cnt_fail > str_length Then str_length = cnt_fail
+                                If (cnt_fail / str_length) * 100 = 100 Then
+                                    ProgressBar1.Value = 99
+                                Else
+                                    ProgressBar1.Value = CInt((cnt_fail / str_length) * 100)
+                                End If
+                                lblProgress.Text = " Received: " & Format((cnt_fail / 1000000), "##0.000") & " mb"
+
+                                If cancel_scan >= 30 Then
+                                    Application.DoEvents()
+                                    'clean out files and memory - leave status as P0#SFX
+                                    IOS.Close()
+                                    webRp.Close()
+                                    If Not sFilestream Is Nothing Then sFilestream.Close()
+                                    If IO.File.Exists(path_netcasts & retry.title & "\" & nc_card.file_name) Then IO.File.Delete(path_netcasts & retry.title & "\" & nc_card.file_name)
+
+                                    progPanel.Visible = False
+                                    ProgressBar1.Value = 0
+                                    lblProgress.Text = ""
+                                    dispList("Full", alNetcast)
+                                    lv1.Refresh()
+                                    Return alRetry
+                                End If
+                                Application.DoEvents()
+                            Loop While cBytes > 0
+
+                            ProgressBar1.Value = 100
+                            lblProgress.Text = " Checking ..."
+                            Application.DoEvents()
+                            Try
+                                IOS.Close()
+                                webRp.Close()
+                                sFilestream.Close()
+                            Catch ex As Exception
+                                'Do Nothing
+                            End Try
+                        Catch ex As Exception
+                            Application.DoEvents()
+                            Try
+                                IOS.Close()
+                                webRp.Close()
+                                sFilestream.Close()
+                            Catch ex3 As Exception
+                                'Do Nothing
+                            End Try
+                            Try
+                                If IO.File.Exists(path_netcasts & retry.title & "\" & nc_card.file_name) Then IO.File.Delete(path_netcasts & retry.title & "\" & nc_card.file_name)
+                            Catch
+                            End Try
+                        End Try
+
+                        Try
+                            If IO.File.Exists(path_netcasts & retry.title & "\" & nc_card.file_name) Then
+                                If str_length - 500 > FileLen(path_netcasts & retry.title & "\" & nc_card.file_name) Then
+                                End If
+
+                                'If file is good, then
+                                'Update status - all good
+                                'Add duration
+                                nc_card.status = "#P0#SX"
+                                nc_card.duration = getDuration(path_netcasts & retry.title & "\" & nc_card.file_name)
+
+                            Else
+
+                                cnt_item = Integer.Parse(nc_card.status.Substring(nc_card.status.IndexOf("#SF") + 3, 2))
+                                cnt_item = cnt_item + 1
+
+                                If cnt_item > 3 Then
+                                    'did it fail 3 times?
+                                    'If yes then change status to #sfx and archive the netcast
+                                    nc_card.status = "#P0#SFX"
+                                    'archive status of #SFX
+                                    Do While lock_nc_archive = True
+                                        sleep_do(100)
+                                    Loop
+                                    lock_nc_archive = True
+                                    fsNetcasts = IO.File.AppendText(path_data & old_netcasts)
+                                    fsNetcasts.WriteLine(nc_card.netcast)
+                                    fsNetcasts.WriteLine(nc_card.title)
+                                    fsNetcasts.WriteLine(nc_card.file_name)
+                                    fsNetcasts.Close()
+                                    lock_nc_archive = False
+
+                                ElseIf cnt_item < 10 Then
+                                    nc_card.status = "#P0#SF" & "0" & cnt_item.ToString()
+                                Else
+                                    nc_card.status = "#P0#SF" & cnt_item.ToString()
+                                End If
+
+                            End If
+
+                        Catch
+                        End Try
+
+                    Else
+                        'File could not be found in the xml file - mark the netcast as #SFX
+                        nc_card.status = "#P0#SFX"
+                    End If
+                    alNetcast(cnt) = nc_card
+                    'save the netcasts that are not marked #SFX to file
+                    If alFixRetry = True Then
+                        'rewrite new_netcasts.dat file using array list
+                        alRetry.Clear()
+                        For Each nc_card In alNetcast
+                            If nc_card.status.IndexOf("#SFX") = -1 Then alRetry.Add(nc_card)
+                        Next
+
+                        Do While lock_new_nc = True
+                            sleep_do(100)
+                        Loop
+                        lock_new_nc = True
+                        Try
+                            fsNetcasts = IO.File.CreateText(path_data & new_netcasts)
+                            For Each nc_card In alRetry
+                                fsNetcasts.WriteLine(nc_card.netcast)
+                                fsNetcasts.WriteLine(nc_card.title)
+                                fsNetcasts.WriteLine(nc_card.file_name)
+                                fsNetcasts.WriteLine(nc_card.pub_date)
+                                fsNetcasts.WriteLine(nc_card.status)
+                                fsNetcasts.WriteLine(nc_card.duration)
+                            Next
+                            fsNetcasts.Close()
+                        Catch ex As Exception
+                            MsgBox("Retry Funct - cannot write netcasts to file", MsgBoxStyle.Critical, Nothing)
+                        End Try
+                        lock_new_nc = False
+                    End If
+                    dispList("Full", alNetcast)
+                End If
+            End If
+            If cancel_scan >= 20 Then
+                progPanel.Visible = False
+                ProgressBar1.Value = 0
+                lblProgress.Text = ""
+                Application.DoEvents()
+                Return alRetry
+            End If
+        Next
+        If alFixRetry = True Then
+            Return alRetry
+        End If
+        Return alNetcast
+    End Function
+#End Region
+
+End Class

@@ -9,7 +9,7 @@ Partial Public Class Form1
 
     Private WithEvents serialPort As IO.Ports.SerialPort
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim check_header As New Netcast_header
         Dim netcastList As New ArrayList

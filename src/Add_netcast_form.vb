@@ -427,8 +427,8 @@ Public Class Add_netcast_form
     End Function
 
     Private Sub btnJustExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnJustExit.Click
-        Me.Dispose()
         Me.Close()
+        Me.Dispose()
 
     End Sub
 

@@ -9,8 +9,8 @@ Public Class diag_scan
     Private Sub btn_cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_cancel.Click
         ' Zero clears any pending stop request.
         cancel_scan = 0
-        Me.Dispose()
         Me.Close()
+        Me.Dispose()
     End Sub
 
     Private Sub btn_now_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_now.Click

@@ -59,8 +59,9 @@ Public Module Fixture
     ''' Makes a new default Form1 on the data folder and shows it, as the start does; the dialogs
     ''' that the start opens are handed to answer (all closed when none is given).
     ''' </summary>
-    Public Function StartForm1(ByVal root As String, Optional ByVal answer As Modal = Nothing) As Form1
+    Public Function StartForm1(ByVal root As String, Optional ByVal answer As Modal = Nothing, Optional ByVal firstRun As Boolean = False) As Form1
         UseSettings(root)
+        Global.NetcastXpress.My.MySettings.Default.nx_init = Not firstRun
         galHeader.Clear()
         cancel_scan = 0
         retry_flag = False
@@ -72,6 +73,11 @@ Public Module Fixture
         End Using
         Return f
     End Function
+
+    ''' <summary>Clicks a control that has no PerformClick, such as Form1's picture buttons.</summary>
+    Public Sub ClickOn(ByVal c As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
 
     ''' <summary>The rows of the main list that hold text.</summary>
     Public Function Rows(ByVal f As Form1) As List(Of String)

@@ -26,8 +26,11 @@ Public Class Modal
                          End Function)
     End Function
 
+    ''' <summary>The dialog's title and words; Mono draws a message box's text itself (msgbox_text).</summary>
     Public Shared Function Text(ByVal f As Form) As String
+        Dim said As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Dim all As String = f.Text
+        If said IsNot Nothing Then all &= " " & CStr(said.GetValue(f))
         For Each c As Control In f.Controls
             all &= " " & c.Text
         Next

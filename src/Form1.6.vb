@@ -30,7 +30,7 @@ Partial Public Class Form1
         Dim rc As Integer
         Dim m_iRet As Integer
         Dim deviceID As Integer
-        Dim m_lpCurrentDevice As Integer
+        Dim m_lpCurrentDevice As Long
         Dim pDevice As IntPtr
         Dim curDevice As CONADefinitions.CONAPI_DEVICE
         Dim fi As FileInfo
@@ -72,7 +72,7 @@ Partial Public Class Form1
 
                 buffer = Marshal.AllocHGlobal(1 * Marshal.SizeOf(GetType(CONADefinitions.CONAPI_DEVICE)))
                 m_iRet = CONADeviceManagement.CONAGetDevices(m_hDMHandle, 1, buffer)
-                m_lpCurrentDevice = buffer.ToInt32 + 0 * Marshal.SizeOf(GetType(CONADefinitions.CONAPI_DEVICE))
+                m_lpCurrentDevice = buffer.ToInt64 + 0 * Marshal.SizeOf(GetType(CONADefinitions.CONAPI_DEVICE))
                 pDevice = CType(m_lpCurrentDevice, IntPtr)
                 curDevice = CType(Marshal.PtrToStructure(pDevice, GetType(CONADefinitions.CONAPI_DEVICE)), CONADefinitions.CONAPI_DEVICE)
                 serialNumber = curDevice.pstrSerialNumber

@@ -193,7 +193,7 @@ Partial Public Class Form1
             errCode = CONADeviceManagement.CONACloseDM(Me.m_hDMHandle)
             errCode = ConnAPI.CONAUninitialize(0)
 
-            Runtime.InteropServices.Marshal.FreeHGlobal(Me.buffer)
+            Runtime.InteropServices.Marshal.FreeHGlobal(Me.buffer) : Me.buffer = IntPtr.Zero
             Try
                 Me.serialPort.Close()
             Catch ex As Exception

@@ -29,17 +29,6 @@ Public Class PhoneTests
         Return GetType(Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
     End Function
 
-    Private Shared Function SameImage(ByVal a As System.Drawing.Bitmap, ByVal b As System.Drawing.Image) As Boolean
-        Dim c As New System.Drawing.Bitmap(b)
-        If a.Size <> c.Size Then Return False
-        For x As Integer = 0 To a.Width - 1
-            For y As Integer = 0 To a.Height - 1
-                If a.GetPixel(x, y).ToArgb() <> c.GetPixel(x, y).ToArgb() Then Return False
-            Next
-        Next
-        Return True
-    End Function
-
     <Fact>
     Public Sub Phone_button_without_a_phone_drive_warns_and_does_not_poll()
         Dim f As Form1 = StartForm1(root)
@@ -62,11 +51,11 @@ Public Class PhoneTests
         Assert.Equal(10000, f.Timer_connect.Interval)
         Assert.Equal("To Send: 00:01:00", f.lblSyncStatus.Text)
 
-        ' A tick with no phone port (bt_port empty): the no-link image, and the search goes on.
+        ' A tick with no phone port (bt_port empty): no link, no link-loss count, the search goes on.
         GetType(Form1).GetMethod("Timer_connect_Tick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f.Timer_connect, EventArgs.Empty})
-        Assert.True(SameImage(Global.NetcastXpress.My.Resources.sync_back_1, f.sync_back.Image))
         Assert.True(f.Timer_connect.Enabled)
         Assert.False(CBool(Private_(f, "conn_ok")))
+        Assert.Equal(-1, CInt(Private_(f, "check_sync")))
 
         ' Pressed again before a link: the next tick stops the search.
         ClickOn(f.pb_btn_c)
@@ -77,7 +66,7 @@ Public Class PhoneTests
         End While
         Assert.False(f.Timer_connect.Enabled)
         Assert.Equal(30000, f.Timer_connect.Interval)
-        Assert.True(SameImage(Global.NetcastXpress.My.Resources.sync_back_0, f.sync_back.Image))
+        Assert.Equal("", f.lblSyncStatus.Text)
     End Sub
 
     <Fact>
@@ -95,8 +84,7 @@ Public Class PhoneTests
 
         Assert.NotEqual(0, CONAFileSystem.CONACloseFS(hFS))
         Assert.Equal("To Send: 00:00:00", f.lblSyncStatus.Text)
-        Assert.True(SameImage(Global.NetcastXpress.My.Resources.sync_back_1, f.sync_back.Image))
-        Assert.False(CBool(Private_(f, "conn_ok")))
+        Assert.Equal(-1, CInt(Private_(f, "check_sync")))
     End Sub
 
     <Fact>

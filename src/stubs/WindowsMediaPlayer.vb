@@ -74,9 +74,10 @@ Namespace Global.AxWMPLib
             If m_state = WMPLib.WMPPlayState.wmppsPlaying Then SetState(WMPLib.WMPPlayState.wmppsStopped)
         End Sub
 
+        ' State and file name at the bottom, where the cover art shown over the player leaves them seen.
         Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
             MyBase.OnPaint(e)
-            e.Graphics.DrawString(m_state.ToString.Substring(5) & vbCrLf & Text, Font, System.Drawing.Brushes.Black, ClientRectangle)
+            e.Graphics.DrawString(m_state.ToString.Substring(5) & vbCrLf & Text, Font, System.Drawing.Brushes.Black, ClientRectangle, New System.Drawing.StringFormat With {.LineAlignment = System.Drawing.StringAlignment.Far})
         End Sub
 
         Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit

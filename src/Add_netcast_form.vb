@@ -155,7 +155,7 @@ Public Class Add_netcast_form
                         stNetcast_items2.pub_date = n_node3.InnerText
                         n_node3 = n_node.SelectSingleNode("enclosure")
                         at_list = n_node3.Attributes
-                        at = at_list.Item("url")
+                        at = at_list("url")
                         stNetcast_items2.file_name = at.InnerText
                         ' The item is added only after title, pubDate and the enclosure url have
                         ' all been read, so an item missing any of them is never partly added.
@@ -427,8 +427,8 @@ Public Class Add_netcast_form
     End Function
 
     Private Sub btnJustExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnJustExit.Click
-        Me.Dispose()
         Me.Close()
+        Me.Dispose()
 
     End Sub
 

@@ -295,8 +295,8 @@ Public Class Diag_Netcast_options
     End Sub
 
     Private Sub btnJustExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnJustExit.Click
-        Me.Dispose()
         Me.Close()
+        Me.Dispose()
     End Sub
     Private Sub btnSubscribe_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSubscribe.Click
         Dim strKeep As String = ""
@@ -382,8 +382,8 @@ Public Class Diag_Netcast_options
         Catch myEx As Exception
         End Try
 
-        Me.Dispose()
         Me.Close()
+        Me.Dispose()
     End Sub
 
     Private Sub lvAddNetcast_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lvAddNetcast.MouseUp

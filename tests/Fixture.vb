@@ -1,5 +1,3 @@
-Imports NetcastXpress
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>

@@ -1,7 +1,3 @@
-Imports System.Reflection
-Imports System.Collections.Generic
-Imports NetcastXpress
-
 ''' <summary>
 ''' The phone update as far as it runs here: the phone button, the search for the phone's port,
 ''' closing the link, and Install on a phone served by the connectivity stand-in.
@@ -21,10 +17,6 @@ Public Class PhoneTests
         Global.NetcastXpress.My.MyProject.Forms.Form1.Timer_connect.Enabled = False
     End Sub
 
-    Private Shared Sub ClickOn(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-    End Sub
-
     Private Shared Function Private_(ByVal f As Form1, ByVal name As String) As Object
         Return GetType(Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
     End Function
@@ -33,11 +25,10 @@ Public Class PhoneTests
     Public Sub Phone_button_without_a_phone_drive_warns_and_does_not_poll()
         Dim f As Form1 = StartForm1(root)
 
-        Dim told As New List(Of String)
-        Using m = CloseAllTelling(told)
+        Using m As Modal = Modal.CloseAll()
             ClickOn(f.pb_btn_c)
+            Assert.Contains("NetcastXpress needs to be installed on the phone", m.Shown.Single())
         End Using
-        Assert.Contains("NetcastXpress needs to be installed on the phone", told.Single())
         Assert.False(f.Timer_connect.Enabled)
     End Sub
 
@@ -110,20 +101,3 @@ Public Class PhoneTests
     End Sub
 
 End Class
-
-''' <summary>
-''' Test helper: closes every dialog as Modal.CloseAll does and keeps what each said. Mono draws a
-''' message box's text itself (field msgbox_text), so it is no control's Text.
-''' </summary>
-Friend Module MessageText
-
-    Public Function CloseAllTelling(ByVal told As List(Of String)) As Modal
-        Return New Modal(Function(d)
-                             Dim text As Reflection.FieldInfo = d.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                             told.Add(If(text Is Nothing, Modal.Text(d), CStr(text.GetValue(d))))
-                             d.Close()
-                             Return True
-                         End Function)
-    End Function
-
-End Module

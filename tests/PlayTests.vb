@@ -1,7 +1,3 @@
-Imports System.Reflection
-Imports System.Collections.Generic
-Imports NetcastXpress
-
 Public Class PlayTests
 
     <Fact>
@@ -19,14 +15,13 @@ Public Class PlayTests
         Assert.True(f.media_episode.Visible And f.wm_art.Visible)
         Assert.Equal(root & "\netcasts\Show A\first.mp3", f.media_episode.URL)
         Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, f.media_episode.playState)
-        Dim told As New List(Of String)
-        Using m = CloseAllTelling(told)
+        Using m As Modal = Modal.CloseAll()
             f.RemoveEpisodeToolStripMenuItem.PerformClick()
+            Assert.Contains("Please stop playing this episode before removing it.", m.Shown.Single())
         End Using
-        Assert.Equal({"Please stop playing this episode before removing it."}, told)
 
         ' The user stops the player by clicking it.
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.media_episode, {EventArgs.Empty})
+        ClickOn(f.media_episode)
 
         Assert.False(f.media_episode.Visible Or f.wm_art.Visible Or f.wm_label.Visible)
         Assert.Equal("", f.media_episode.URL)

@@ -1,6 +1,3 @@
-Imports System.Net
-Imports NetcastXpress
-
 ''' <summary>
 ''' Test helper: serves feeds and cover art from 127.0.0.1 on a free port, on its own thread, and
 ''' records the paths asked for.
@@ -78,17 +75,6 @@ Public Class ShowTests
         End Using
     End Function
 
-    ''' <summary>Raises Click on a control the user clicks (picture buttons, the hidden button).</summary>
-    Private Shared Sub ClickOn(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-    End Sub
-
-    ''' <summary>The text a message box shows (Mono draws it rather than holding it in a control).</summary>
-    Private Shared Function Said(ByVal d As Form) As String
-        Dim fld As Reflection.FieldInfo = d.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        Return If(fld Is Nothing, Modal.Text(d), CStr(fld.GetValue(d)))
-    End Function
-
     Private Shared ReadOnly Messages As New List(Of String)
 
     ''' <summary>Answers message boxes with the given button and hands other dialogs to work, run from the dialog's own loop once ready.</summary>
@@ -99,10 +85,10 @@ Public Class ShowTests
                                  If ready IsNot Nothing AndAlso Not ready(d) Then Return False
                                  d.BeginInvoke(New Action(Sub() work(d)))
                              ElseIf b IsNot Nothing Then
-                                 Messages.Add(Said(d))
+                                 Messages.Add(Modal.Text(d))
                                  b.PerformClick()
                              Else
-                                 Messages.Add(Said(d))
+                                 Messages.Add(Modal.Text(d))
                                  d.Close()
                              End If
                              Return True
@@ -258,7 +244,7 @@ Public Class ShowTests
         Using Answer("Yes")
             f.RemoveNETCASTToolStripMenuItem.PerformClick()
         End Using
-        Assert.Equal({"Do you really want to remove this Netcast ?"}, Messages)
+        Assert.Contains("Do you really want to remove this Netcast ?", Messages.Single())
         Assert.Equal({" S2"}, Rows(f))
         Assert.Equal(Show("u2", "S2"), ReadData(root, "netcast_header.dat"))
         Assert.False(Directory.Exists(Path.Combine(root, "netcasts", "S1")))

@@ -1,5 +1,3 @@
-Imports NetcastXpress
-
 Public Class StartTests
 
     <Fact>

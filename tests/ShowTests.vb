@@ -277,7 +277,7 @@ Public Class ShowTests
         End Using
     End Sub
 
-    <Fact(Skip:="Under Mono the options dialog throws ObjectDisposedException at ShowDialog when other tests ran first; not yet found why")>
+    <Fact>
     Public Sub Options_reads_group_and_keep_and_Apply_rewrites_the_header()
         Using srv As New FeedServer()
             Dim url As String = srv.AddFeed("o.xml", "Opt Show", "", Ep1, Ep2, Ep3)

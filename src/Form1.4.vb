@@ -325,14 +325,14 @@ Partial Public Class Form1
                             If fixTitle.Equals(nc_card.title) And fixNetcast.Equals(nc_card.pub_date) Then
                                 tNode = xNode.SelectSingleNode("enclosure")
                                 attCol = tNode.Attributes
-                                tNode = attCol.Item("url")
+                                tNode = attCol.ItemOf("url")
                                 nc_card.file_name = tNode.Value
                                 If nc_card.file_name.ToLower.IndexOf(".mp3") <> -1 Then
                                     If nc_card.file_name.ToLower.EndsWith(".mp3") = False Then
                                         nc_card.file_name = nc_card.file_name.Substring(0, nc_card.file_name.ToLower.LastIndexOf(".mp3") + 4)
                                     End If
                                 End If
-                                tNode = attCol.Item("length")
+                                tNode = attCol.ItemOf("length")
                                 If tNode.Value = "" Then
                                     str_length = 0
                                 Else

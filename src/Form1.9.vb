@@ -575,13 +575,20 @@ Partial Public Class Form1
                     Try
                         File.Delete(path_netcasts & items_header.title & "\small_aa.gif")
 
-                        Dim Morgue As New Bitmap(path_netcasts & items_header.title & "\big_aa.img")
+                        ' The files go through FileStream, as the art is read elsewhere here: a
+                        ' Bitmap given a path opens it natively, and under Mono a backslash path
+                        ' is not found there.
+                        Dim aa_in As New FileStream(path_netcasts & items_header.title & "\big_aa.img", FileMode.Open, FileAccess.Read)
+                        Dim Morgue As New Bitmap(aa_in)
                         Dim Morgue1 As Image = Morgue.GetThumbnailImage(50, 50, Nothing, Nothing)
                         ' Disposing the Bitmap releases its hold on big_aa.img before the file is
                         ' opened again for the picture box.
                         Morgue.Dispose()
+                        aa_in.Close()
 
-                        Morgue1.Save(path_netcasts & items_header.title & "\small_aa.gif", ImageFormat.Gif)
+                        Dim gif_out As New FileStream(path_netcasts & items_header.title & "\small_aa.gif", FileMode.Create)
+                        Morgue1.Save(gif_out, ImageFormat.Gif)
+                        gif_out.Close()
 
                     Catch ex As Exception
                     End Try

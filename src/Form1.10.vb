@@ -18,9 +18,10 @@ Partial Public Class Form1
         ' once without the normal form close.
         My.Settings.Save()
 
-        ' Interval 1000 with scan_next_dbl at 0 marks a running on-demand scan; the click then
+        ' Interval 1000 with scan_next_dbl at 0 or below (it counts down past 0 while the shows
+        ' are scanned) marks a running on-demand scan; the click then
         ' only requests a cancel (cancel_scan 1) and the app stays open.
-        If Me.Timer_get_netcasts.Interval = 1000 And Me.scan_next_dbl = 0 Then
+        If Me.Timer_get_netcasts.Interval = 1000 And Me.scan_next_dbl <= 0 Then
             cancel_scan = 1
             diag_scan.Show()
         Else
@@ -411,7 +412,7 @@ Partial Public Class Form1
         End If
 
         ' An on-demand scan is cancelled instead of exiting, as in Btn_x.
-        If Me.Timer_get_netcasts.Interval = 1000 And Me.scan_next_dbl = 0 Then
+        If Me.Timer_get_netcasts.Interval = 1000 And Me.scan_next_dbl <= 0 Then
             cancel_scan = 1
             diag_scan.Show()
         Else

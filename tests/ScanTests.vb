@@ -210,10 +210,11 @@ Public Class ScanTests
         Using srv As New FeedServer(), m = Modal.CloseAll()
             Dim root As String = Nothing
             srv.Feed("a.xml", {"Once", "once.mp3", "Mon, 01 Jun 2020 10:00:00 GMT"}, {"Thrice", "thrice.mp3", "Tue, 02 Jun 2020 10:00:00 GMT"})
-            Dim f As Form1 = Start(srv, root)
             Dim once As String() = {"Show A", "Once", "once.mp3", "Mon, 01 Jun 2020 10:00:00 GMT", "#P0#SF01", "0"}
             Dim thrice As String() = {"Show A", "Thrice", "thrice.mp3", "Tue, 02 Jun 2020 10:00:00 GMT", "#P0#SF03", "0"}
+            Start(srv, root)
             WriteData(root, "new_netcasts.dat", once.Concat(thrice).ToArray())
+            Dim f As Form1 = StartForm1(root)
             Dim items As New ArrayList
             For Each r As String() In {once, thrice}
                 items.Add(New Netcast_items With {.netcast = r(0), .title = r(1), .file_name = r(2), .pub_date = r(3), .status = r(4), .duration = r(5)})

@@ -1,67 +1,3 @@
-Imports System.Net
-Imports System.Reflection
-Imports NetcastXpress
-
-''' <summary>Serves feeds, art and MP3s from memory on 127.0.0.1 at a free port; names starting "slow" come in 20 parts over 2 s.</summary>
-Public Class FeedServer
-    Implements IDisposable
-
-    Private ReadOnly m_listener As New HttpListener()
-    Public ReadOnly Files As New Concurrent.ConcurrentDictionary(Of String, Byte())
-    Public ReadOnly Root As String
-
-    Public Sub New()
-        Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        Root = "http://127.0.0.1:" & port & "/"
-        m_listener.Prefixes.Add(Root)
-        m_listener.Start()
-        Dim t As New Threading.Thread(AddressOf Serve) With {.IsBackground = True}
-        t.Start()
-    End Sub
-
-    Private Sub Serve()
-        Try
-            Do
-                Dim c As HttpListenerContext = m_listener.GetContext()
-                Dim name As String = c.Request.Url.AbsolutePath.TrimStart("/"c)
-                Dim body As Byte() = Nothing
-                Try
-                    If Files.TryGetValue(name, body) Then
-                        c.Response.ContentLength64 = body.Length
-                        Dim part As Integer = If(name.StartsWith("slow"), body.Length \ 20 + 1, body.Length)
-                        For i As Integer = 0 To body.Length - 1 Step part
-                            c.Response.OutputStream.Write(body, i, Math.Min(part, body.Length - i))
-                            If part < body.Length Then Threading.Thread.Sleep(100)
-                        Next
-                    Else
-                        c.Response.StatusCode = 404
-                    End If
-                    c.Response.Close()
-                Catch
-                End Try
-            Loop
-        Catch
-        End Try
-    End Sub
-
-    ''' <summary>An RSS feed of items given as {title, file, pubDate}, in that order, with art.</summary>
-    Public Sub Feed(ByVal name As String, ByVal ParamArray items()() As String)
-        Dim xml As String = "<?xml version=""1.0""?><rss version=""2.0"" xmlns:itunes=""http://www.itunes.com/dtds/podcast-1.0.dtd""><channel><title>T</title><itunes:image href=""" & Root & "art.png""/>"
-        For Each it As String() In items
-            Dim len As Integer = If(Files.ContainsKey(it(1)), Files(it(1)).Length, 5000)
-            xml &= "<item><title>" & it(0) & "</title><enclosure url=""" & Root & it(1) & """ length=""" & len & """ type=""audio/mpeg""/><pubDate>" & it(2) & "</pubDate></item>"
-        Next
-        Files(name) = Text.Encoding.UTF8.GetBytes(xml & "</channel></rss>")
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        m_listener.Close()
-    End Sub
-End Class
-
 Public Class ScanTests
 
     ''' <summary>MPEG-1 Layer III frames, 44.1 kHz: 128 kbps (index 9, 417 bytes) or 64 kbps (index 5, 208 bytes).</summary>
@@ -85,9 +21,9 @@ Public Class ScanTests
         Return StartForm1(root)
     End Function
 
-    Private Shared Sub Click(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-    End Sub
+    Private Shared Function Art(ByVal srv As FeedServer) As String
+        Return "<itunes:image href=""" & srv.Root & "art.png""/>"
+    End Function
 
     Private Shared Sub Pump(ByVal until As Func(Of Boolean), Optional ByVal seconds As Integer = 30)
         Dim stopAt As Date = Now.AddSeconds(seconds)
@@ -122,10 +58,10 @@ Public Class ScanTests
         Using srv As New FeedServer(), m = Modal.CloseAll()
             Dim root As String = Nothing
             srv.Files("e1.mp3") = Mp3(9, 1200)
-            srv.Feed("a.xml", {"Episode One", "e1.mp3", "Mon, 01 Jun 2020 10:00:00 GMT"})
+            srv.AddFeed("a.xml", "T", Art(srv), {"Episode One", "Mon, 01 Jun 2020 10:00:00 GMT", "e1.mp3"})
             Dim f As Form1 = Start(srv, root)
 
-            Click(f.pb_btn_b)
+            ClickOn(f.pb_btn_b)
             Pump(Function() f.lblScanNext.Text = "Next scan: 00:00:02")
             Pump(Function() f.lblScanNext.Text = "Next scan: 01:00:00")
 
@@ -141,7 +77,7 @@ Public Class ScanTests
             Assert.Equal("00:00:31", f.lv1.Items(1).SubItems(2).Text)
             Assert.Equal("01 Jun 20", f.lv1.Items(0).SubItems(1).Text)
 
-            Click(f.pb_btn_b)
+            ClickOn(f.pb_btn_b)
             Pump(Function() Not f.Timer_get_netcasts.Enabled)
             Assert.Equal("", f.lblScanNext.Text)
             Assert.Equal(30000, f.Timer_get_netcasts.Interval)
@@ -152,7 +88,7 @@ Public Class ScanTests
     Public Sub A_show_with_no_new_episode_or_a_dead_feed_is_marked_on_its_row()
         Using srv As New FeedServer(), m = Modal.CloseAll()
             Dim root As String = Nothing
-            srv.Feed("a.xml")
+            srv.AddFeed("a.xml", "T", Art(srv))
             Dim f As Form1 = Start(srv, root)
             f.get_netcasts()
             Assert.Equal("No new netcasts available", f.lv1.Items(0).SubItems(4).Text)
@@ -174,7 +110,7 @@ Public Class ScanTests
             srv.Files("e1.mp3") = Mp3(9, 800)
             srv.Files("e2.mp3") = Mp3(9, 800)
             srv.Files("e3.mp3") = Mp3(9, 800)
-            srv.Feed("a.xml", {"E1", "e1.mp3", "Mon, 01 Jun 2020 10:00:00 GMT"}, {"E2", "e2.mp3", "Tue, 02 Jun 2020 10:00:00 GMT"}, {"E3", "e3.mp3", "Wed, 03 Jun 2020 10:00:00 GMT"})
+            srv.AddFeed("a.xml", "T", Art(srv), {"E1", "Mon, 01 Jun 2020 10:00:00 GMT", "e1.mp3"}, {"E2", "Tue, 02 Jun 2020 10:00:00 GMT", "e2.mp3"}, {"E3", "Wed, 03 Jun 2020 10:00:00 GMT", "e3.mp3"})
             Dim f As Form1 = Start(srv, root, "GROUP02 KEEPN")
             f.get_netcasts()
             Assert.Equal("01/01/1999", ReadData(root, "netcast_header.dat")(6))
@@ -189,7 +125,7 @@ Public Class ScanTests
     Public Sub A_failed_download_is_listed_red_and_the_next_scan_retries_it()
         Using srv As New FeedServer(), m = Modal.CloseAll()
             Dim root As String = Nothing
-            srv.Feed("a.xml", {"Lost", "lost.mp3", "Mon, 01 Jun 2020 10:00:00 GMT"})
+            srv.AddFeed("a.xml", "T", Art(srv), {"Lost", "Mon, 01 Jun 2020 10:00:00 GMT", "lost.mp3"})
             Dim f As Form1 = Start(srv, root)
             f.get_netcasts()
             Assert.Equal({"Show A", "Lost", "lost.mp3", "Mon, 01 Jun 2020 10:00:00 GMT", "#P0#SF01", "0"}, Records(root, "new_netcasts.dat").Single())
@@ -209,7 +145,7 @@ Public Class ScanTests
     Public Sub RetryFailed_counts_failures_and_archives_the_fourth()
         Using srv As New FeedServer(), m = Modal.CloseAll()
             Dim root As String = Nothing
-            srv.Feed("a.xml", {"Once", "once.mp3", "Mon, 01 Jun 2020 10:00:00 GMT"}, {"Thrice", "thrice.mp3", "Tue, 02 Jun 2020 10:00:00 GMT"})
+            srv.AddFeed("a.xml", "T", Art(srv), {"Once", "Mon, 01 Jun 2020 10:00:00 GMT", "once.mp3"}, {"Thrice", "Tue, 02 Jun 2020 10:00:00 GMT", "thrice.mp3"})
             Dim once As String() = {"Show A", "Once", "once.mp3", "Mon, 01 Jun 2020 10:00:00 GMT", "#P0#SF01", "0"}
             Dim thrice As String() = {"Show A", "Thrice", "thrice.mp3", "Tue, 02 Jun 2020 10:00:00 GMT", "#P0#SF03", "0"}
             Start(srv, root)
@@ -233,13 +169,13 @@ Public Class ScanTests
         Using srv As New FeedServer()
             Dim root As String = Nothing
             srv.Files("slow.mp3") = Mp3(9, 1200)
-            srv.Feed("a.xml", {"Slow", "slow.mp3", "Mon, 01 Jun 2020 10:00:00 GMT"})
+            srv.AddFeed("a.xml", "T", Art(srv), {"Slow", "Mon, 01 Jun 2020 10:00:00 GMT", "slow.mp3"})
             Dim f As Form1 = Start(srv, root)
             Dim m As Modal = Modal.CloseAll()
             Dim dlg As diag_scan = Nothing
             Dim exitSeen, addSeen As Boolean
             OnceWhen(Function() f.progPanel.Visible, Sub()
-                                                       Click(f.pb_btn_e)
+                                                       ClickOn(f.pb_btn_e)
                                                        dlg = Global.NetcastXpress.My.MyProject.Forms.diag_scan
                                                        exitSeen = dlg.Visible AndAlso cancel_scan = 1
                                                        dlg.btn_cancel.PerformClick()
@@ -249,7 +185,7 @@ Public Class ScanTests
                                                        dlg.btn_wait.PerformClick()
                                                    End Sub)
 
-            Click(f.pb_btn_b)
+            ClickOn(f.pb_btn_b)
             Pump(Function() m.Shown.Count > 0)
 
             Assert.True(exitSeen AndAlso addSeen)
@@ -266,13 +202,13 @@ Public Class ScanTests
         Using srv As New FeedServer(), m = Modal.CloseAll()
             Dim root As String = Nothing
             srv.Files("slow.mp3") = Mp3(9, 1200)
-            srv.Feed("a.xml", {"Slow", "slow.mp3", "Mon, 01 Jun 2020 10:00:00 GMT"})
+            srv.AddFeed("a.xml", "T", Art(srv), {"Slow", "Mon, 01 Jun 2020 10:00:00 GMT", "slow.mp3"})
             Dim f As Form1 = Start(srv, root)
             OnceWhen(Function() f.progPanel.Visible AndAlso f.ProgressBar1.Value > 0, Sub()
-                                                                                          Click(f.pb_btn_b)
+                                                                                          ClickOn(f.pb_btn_b)
                                                                                           Global.NetcastXpress.My.MyProject.Forms.diag_scan.btn_now.PerformClick()
                                                                                       End Sub)
-            Click(f.pb_btn_b)
+            ClickOn(f.pb_btn_b)
             Pump(Function() f.Timer_get_netcasts.Interval = 30000)
 
             Assert.False(File.Exists(root & "/netcasts/Show A/slow.mp3"))
@@ -313,7 +249,7 @@ Public Class ScanTests
         WriteData(root, "netcast_header.dat", Show("http://127.0.0.1:9/a.xml", "Show A"))
         WriteData(root, "new_netcasts.dat", Episode("Show A", "Waiting", "w.mp3"))
         Dim f As Form1 = StartForm1(root)
-        Click(f.pb_btn_b)
+        ClickOn(f.pb_btn_b)
         f.lv1.Items(1).Selected = True
         f.RemoveEpisodeToolStripMenuItem.PerformClick()
         Assert.Equal(14, cancel_scan)
@@ -383,7 +319,7 @@ Public Class ScanTests
             For Each n As String In {"e1.mp3", "e2.mp3", "e3.mp3", "e4.mp3"}
                 srv.Files(n) = Mp3(9, 800)
             Next
-            srv.Feed("a.xml", {"E4", "e4.mp3", "Thu, 04 Jun 2020 10:00:00 GMT"}, {"E3", "e3.mp3", "Wed, 03 Jun 2020 10:00:00 GMT"}, {"E2", "e2.mp3", "Tue, 02 Jun 2020 10:00:00 GMT"}, {"E1", "e1.mp3", "Mon, 01 Jun 2020 10:00:00 GMT"})
+            srv.AddFeed("a.xml", "T", Art(srv), {"E4", "Thu, 04 Jun 2020 10:00:00 GMT", "e4.mp3"}, {"E3", "Wed, 03 Jun 2020 10:00:00 GMT", "e3.mp3"}, {"E2", "Tue, 02 Jun 2020 10:00:00 GMT", "e2.mp3"}, {"E1", "Mon, 01 Jun 2020 10:00:00 GMT", "e1.mp3"})
             Dim f As Form1 = Start(srv, root)
             WriteData(root, "old_netcasts.dat", "Show A", "E1", "e1.mp3")
             WriteData(root, "new_netcasts.dat", Episode("Show A", "E2", "e2.mp3"))

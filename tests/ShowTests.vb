@@ -1,61 +1,3 @@
-''' <summary>
-''' Test helper: serves feeds and cover art from 127.0.0.1 on a free port, on its own thread, and
-''' records the paths asked for.
-''' </summary>
-Public Class FeedServer
-    Implements IDisposable
-
-    Private ReadOnly m_listener As New HttpListener
-    Public ReadOnly Files As New Dictionary(Of String, Byte())
-    Public ReadOnly Asked As New List(Of String)
-    Public ReadOnly Root As String
-
-    Public Sub New()
-        Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        Root = "http://127.0.0.1:" & port & "/"
-        m_listener.Prefixes.Add(Root)
-        m_listener.Start()
-        Dim t As New Threading.Thread(AddressOf Serve) With {.IsBackground = True}
-        t.Start()
-    End Sub
-
-    ''' <summary>A feed whose items are given as {title, pubDate, enclosure file} in file order.</summary>
-    Public Function AddFeed(ByVal name As String, ByVal title As String, ByVal art As String, ByVal ParamArray items()() As String) As String
-        Dim xml As String = "<?xml version=""1.0""?><rss version=""2.0"" xmlns:itunes=""http://www.itunes.com/dtds/podcast-1.0.dtd""><channel><title>" & title & "</title><description>About</description>" & art
-        For Each it As String() In items
-            xml &= "<item><title>" & it(0) & "</title><pubDate>" & it(1) & "</pubDate><enclosure url=""" & Root & it(2) & """ type=""audio/mpeg"" length=""1""/></item>"
-        Next
-        Files(name) = Text.Encoding.UTF8.GetBytes(xml & "</channel></rss>")
-        Return Root & name
-    End Function
-
-    Private Sub Serve()
-        While m_listener.IsListening
-            Try
-                Dim c As HttpListenerContext = m_listener.GetContext()
-                Dim name As String = c.Request.Url.AbsolutePath.TrimStart("/"c)
-                SyncLock Asked
-                    Asked.Add(name)
-                End SyncLock
-                If Files.ContainsKey(name) Then
-                    c.Response.OutputStream.Write(Files(name), 0, Files(name).Length)
-                Else
-                    c.Response.StatusCode = 404
-                End If
-                c.Response.Close()
-            Catch
-            End Try
-        End While
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        m_listener.Close()
-    End Sub
-End Class
-
 Public Class ShowTests
 
     Private Shared ReadOnly Property Forms As Global.NetcastXpress.My.MyProject.MyForms
@@ -270,9 +212,11 @@ Public Class ShowTests
     End Sub
 
     ''' <summary>Opens Netcast Options on the show row and runs work once the episodes are listed.</summary>
+    ''' <summary>Hands the options dialog to work once its own Shown handler has listed the feed.</summary>
     Private Shared Sub Options(ByVal f As Form1, ByVal work As Action(Of Diag_Netcast_options))
-        Using Answer("OK", Sub(d) work(CType(d, Diag_Netcast_options)),
-                      Function(d) CType(d, Diag_Netcast_options).lvAddNetcast.Items.Count > 0 AndAlso Not CType(d, Diag_Netcast_options).pnlWait.Visible)
+        Dim listed As Boolean = False
+        AddHandler Forms.Diag_Netcast_options.Shown, Sub() listed = True
+        Using Answer("OK", Sub(d) work(CType(d, Diag_Netcast_options)), Function(d) listed)
             Select1(f, " Opt Show").NetcastOptionsToolStripMenuItem.PerformClick()
         End Using
     End Sub

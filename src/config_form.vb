@@ -39,6 +39,7 @@ Public Class config_form
         My.Settings.nx_pr_pwd = txtPrPwd.Text
         My.Settings.nx_bt_port = txtBtPort.Text
         My.Settings.nx_ph_update = chkPhUpdate.Checked
+        My.Settings.nx_ph_drive = My.Settings.nx_ph_drive ' Mono's Save writes a setting never assigned as empty
         My.Settings.nx_init = True
         My.Settings.Save()
 

@@ -55,11 +55,16 @@ Public Module Fixture
 
     ''' <summary>
     ''' Makes a new default Form1 on the data folder and shows it, as the start does; the dialogs
-    ''' that the start opens are handed to answer (all closed when none is given).
+    ''' that the start opens are handed to answer (all closed when none is given). A first run
+    ''' starts from a new user's settings.
     ''' </summary>
     Public Function StartForm1(ByVal root As String, Optional ByVal answer As Modal = Nothing, Optional ByVal firstRun As Boolean = False) As Form1
-        UseSettings(root)
-        Global.NetcastXpress.My.MySettings.Default.nx_init = Not firstRun
+        If firstRun Then
+            File.Delete(Configuration.ConfigurationManager.OpenExeConfiguration(Configuration.ConfigurationUserLevel.PerUserRoamingAndLocal).FilePath)
+            Global.NetcastXpress.My.MySettings.Default.Reload()
+        Else
+            UseSettings(root)
+        End If
         galHeader.Clear()
         cancel_scan = 0
         retry_flag = False

@@ -50,6 +50,8 @@ Public Class StartTests
         Assert.Equal(root & "\netcasts\", path_netcasts)
         Assert.Equal(2 * 86400 + 3 * 3600, scan_gap_dbl)
         Assert.True(Directory.Exists(Path.Combine(root, "netcasts_keep")))
+        Global.NetcastXpress.My.MySettings.Default.Reload()
+        Assert.Equal("NONE", Global.NetcastXpress.My.MySettings.Default.nx_ph_drive)
     End Sub
 
     <Fact>

@@ -22,9 +22,9 @@ Public Class Add_netcast_form
 
         stNetcast_header.netcast_url = txtRssUrl.Text
         If stNetcast_header.netcast_url <> "" Then
+            Dim WSRes As Net.WebResponse = Nothing
             Try
                 Dim WSReq As Net.WebRequest = Net.WebRequest.Create(stNetcast_header.netcast_url)
-                Dim WSRes As Net.WebResponse
                 ' A proxy is set up only when proxy_port holds something other than the "No Proxy"
                 ' value.
                 If Not proxy_port.Equals("No Proxy") Then
@@ -198,6 +198,7 @@ Public Class Add_netcast_form
                 Next
                 lbl_title.Text = stNetcast_header.title
             Catch ex As Exception
+                If WSRes IsNot Nothing Then WSRes.Close()
                 pnlWait.Visible = False
                 MsgBox("Warning! Unable to get Netcast data from the website. Please try later.", MsgBoxStyle.Exclamation)
             End Try

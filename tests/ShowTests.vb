@@ -123,6 +123,34 @@ Public Class ShowTests
     End Sub
 
     <Fact>
+    Public Sub Connect_after_failed_connects_lists_the_feed_and_its_art()
+        Using srv As New FeedServer()
+            srv.Files("page.html") = Text.Encoding.UTF8.GetBytes("<html><body>hello</body></html>")
+            srv.Files("art.png") = Png()
+            Dim url As String = srv.AddFeed("a.xml", "New Show", "<itunes:image href=""" & srv.Root & "art.png""/>", Ep1, Ep2, Ep3)
+            StartForm1(MakeFolders(NewRoot()))
+            Dim a As Add_netcast_form = Forms.Add_netcast_form
+            a.Show()
+            Dim hung As Boolean = False
+            ' A request left waiting for a connection is freed after 15 s and counts as a failure.
+            Dim free As Threading.TimerCallback = Sub(x)
+                                                      hung = True
+                                                      ServicePointManager.FindServicePoint(New Uri(srv.Root)).CloseConnectionGroup("")
+                                                  End Sub
+            Using answers As Modal = Answer("OK"), watchdog As New Threading.Timer(free, Nothing, 15000, Threading.Timeout.Infinite)
+                For Each page As String In {srv.Root & "page.html", srv.Root & "page.html", url}
+                    a.txtRssUrl.Text = page
+                    a.btnGetRSS.PerformClick()
+                Next
+            End Using
+            Assert.False(hung)
+            Assert.Equal(3, a.lvAddNetcast.Items.Count)
+            Assert.Equal(New Drawing.Size(7, 5), a.PictureBox1.Image.Size)
+            a.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Locked_copy_stops_at_three_shows()
         Dim root As String = MakeFolders(NewRoot())
         WriteData(root, "netcast_header.dat", Header(Show("u1", "S1"), Show("u2", "S2"), Show("u3", "S3"), Show("u4", "S4")))

@@ -60,7 +60,11 @@ Public Module Fixture
     ''' </summary>
     Public Function StartForm1(ByVal root As String, Optional ByVal answer As Modal = Nothing, Optional ByVal firstRun As Boolean = False) As Form1
         If firstRun Then
-            File.Delete(Configuration.ConfigurationManager.OpenExeConfiguration(Configuration.ConfigurationUserLevel.PerUserRoamingAndLocal).FilePath)
+            ' A new user has no saved settings: the test host's user.config of this program goes.
+            Dim saved As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), Assembly.GetEntryAssembly().GetCustomAttribute(Of AssemblyCompanyAttribute)().Company)
+            For Each config As String In If(Directory.Exists(saved), Directory.GetFiles(saved, "user.config", SearchOption.AllDirectories), {})
+                If File.ReadAllText(config).Contains("NetcastXpress.My.MySettings") Then File.Delete(config)
+            Next
             Global.NetcastXpress.My.MySettings.Default.Reload()
         Else
             UseSettings(root)

@@ -44,6 +44,7 @@ Partial Public Class Form1
 
         Dim dummy_items As Netcast_items
         Dim dummy_active_list As ArrayList
+        Dim saved_headers As ArrayList
         Dim active_list As ArrayList
         Dim new_items As ArrayList
         Dim repair_out As ArrayList
@@ -229,7 +230,9 @@ Partial Public Class Form1
                 lock_nc_header = True
 
                 ' The header file is re-read and rewritten for each removal, so earlier removals
-                ' in this loop are already on disk and stay out.
+                ' in this loop are already on disk and stay out. If it cannot be read, the headers
+                ' in memory, less this one, are written instead of a partial list.
+                saved_headers = New ArrayList(galHeader)
                 galHeader.Clear()
 
                 Try
@@ -255,11 +258,17 @@ Partial Public Class Form1
                 Catch fnf_ex As FileNotFoundException
 
                     MsgBox("No netcast header file found", MsgBoxStyle.Exclamation)
+                    lock_nc_header = False
                     Exit Function
 
                 Catch ex As Exception
 
                     MsgBox("Error reading netcast_header.dat: " & ex.ToString, MsgBoxStyle.Critical)
+                    If sr_in IsNot Nothing Then sr_in.Close()
+                    galHeader.Clear()
+                    For Each dummy_header In saved_headers
+                        If dummy_header.title.Equals(items_header.title) = False Then galHeader.Add(dummy_header)
+                    Next
 
                 End Try
 
@@ -1191,7 +1200,9 @@ find_ledger_item:
         lock_nc_header = True
 
         ' galHeader is rebuilt from the file with only this header replaced, matched by title, so
-        ' the other headers take their values from disk.
+        ' the other headers take their values from disk. If the file cannot be read, the headers
+        ' in memory are written instead of a partial list.
+        saved_headers = New ArrayList(galHeader)
         galHeader.Clear()
 
         Try
@@ -1219,6 +1230,9 @@ find_ledger_item:
         Catch ex As Exception
 
             MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)
+            If sr_in IsNot Nothing Then sr_in.Close()
+            galHeader.Clear()
+            galHeader.AddRange(saved_headers)
 
         End Try
 

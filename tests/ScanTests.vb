@@ -100,6 +100,22 @@ Public Class ScanTests
             Assert.Equal("Last connection failed", f.lv1.Items(0).SubItems(4).Text)
             Assert.Equal(2, f.lv1.Items(0).ImageIndex)
             Assert.Equal("Last connection failed", ReadData(root, "netcast_header.dat")(4))
+
+            ' The header file is held by another program when the scan reads it back, and let go
+            ' while the warning is shown: the show stays in the file.
+            f = StartForm1(root)
+            m.Dispose()
+            Using held As New FileStream(Path.Combine(root, "data", "netcast_header.dat"), FileMode.Open, FileAccess.ReadWrite, FileShare.None),
+                  letGo As New Modal(Function(dlg)
+                                         held.Dispose()
+                                         dlg.Close()
+                                         Return True
+                                     End Function)
+                f.get_netcasts()
+                Assert.Single(letGo.Shown)
+            End Using
+            Assert.Equal(Show(srv.Root & "a.xml", "Show A").Take(2), ReadData(root, "netcast_header.dat").Take(2))
+            Assert.Equal(8, ReadData(root, "netcast_header.dat").Length)
         End Using
     End Sub
 
@@ -256,6 +272,39 @@ Public Class ScanTests
         Pump(Function() Not f.Timer_get_netcasts.Enabled)
         Assert.Equal({"Show A", "Waiting", "w.mp3"}, ReadData(root, "old_netcasts.dat"))
         Assert.Equal({" Show A"}, Rows(f))
+    End Sub
+
+    <Fact>
+    Public Sub A_removed_show_is_purged_and_a_header_file_that_cannot_be_read_loses_no_other_show()
+        Dim root As String = MakeFolders(NewRoot())
+        Dim both As String() = Show("http://127.0.0.1:9/a.xml", "Show A", "GROUP01 KEEPN REMOVE").Concat(Show("http://127.0.0.1:9/b.xml", "Show B")).ToArray()
+        WriteData(root, "netcast_header.dat", both)
+        Dim f As Form1 = StartForm1(root)
+
+        ' Held by another program while the removal reads it, let go while the warning is shown.
+        Using held As New FileStream(Path.Combine(root, "data", "netcast_header.dat"), FileMode.Open, FileAccess.ReadWrite, FileShare.None),
+              letGo As New Modal(Function(dlg)
+                                     held.Dispose()
+                                     dlg.Close()
+                                     Return True
+                                 End Function)
+            f.get_netcasts()
+            Assert.Single(letGo.Shown)
+        End Using
+        Dim left As String() = ReadData(root, "netcast_header.dat")
+        Assert.Equal(8, left.Length)
+        Assert.Equal("Show B", left(1))
+        Assert.Equal({" Show B"}, Rows(f))
+
+        ' The header file is gone when the removal reads it: the header lock is let go.
+        WriteData(root, "netcast_header.dat", both)
+        f = StartForm1(root)
+        File.Delete(Path.Combine(root, "data", "netcast_header.dat"))
+        Using m = Modal.CloseAll()
+            f.get_netcasts()
+            Assert.Contains("No netcast header file found", m.Shown.Single())
+        End Using
+        Assert.False(CBool(GetType(Form1).GetField("lock_nc_header", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
     End Sub
 
     <Fact>

@@ -873,7 +873,7 @@ find_ledger_item:
                 ' slashes, colons and the other stripped characters. This keeps FileMode.CreateNew
                 ' below from meeting an existing file.
                 If File.Exists(path_netcasts & items_header.title & "\" & items_items_out.file_name) Then
-                    items_items_out.file_name = items_items_out.file_name.Substring(0, items_items_out.file_name.LastIndexOf(".mp3"))
+                    items_items_out.file_name = items_items_out.file_name.Substring(0, items_items_out.file_name.ToLower.LastIndexOf(".mp3"))
                     items_items_out.file_name = items_items_out.file_name & Now
                     items_items_out.file_name = System.Text.RegularExpressions.Regex.Replace(items_items_out.file_name, "[\n\x5c\x2f\x3a\x2a\x3f\x22\x3c\x3f\x7c]", "")
                     items_items_out.file_name = items_items_out.file_name & file_extn

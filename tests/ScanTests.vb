@@ -368,15 +368,25 @@ Public Class ScanTests
             For Each n As String In {"e1.mp3", "e2.mp3", "e3.mp3", "e4.mp3"}
                 srv.Files(n) = Mp3(9, 800)
             Next
-            srv.AddFeed("a.xml", "T", Art(srv), {"E4", "Thu, 04 Jun 2020 10:00:00 GMT", "e4.mp3"}, {"E3", "Wed, 03 Jun 2020 10:00:00 GMT", "e3.mp3"}, {"E2", "Tue, 02 Jun 2020 10:00:00 GMT", "e2.mp3"}, {"E1", "Mon, 01 Jun 2020 10:00:00 GMT", "e1.mp3"})
+            srv.Files("E3.MP3") = Mp3(9, 800)
+            srv.AddFeed("a.xml", "T", Art(srv), {"E4", "Thu, 04 Jun 2020 10:00:00 GMT", "e4.mp3"}, {"E3", "Wed, 03 Jun 2020 10:00:00 GMT", "E3.MP3"}, {"E2", "Tue, 02 Jun 2020 10:00:00 GMT", "e2.mp3"}, {"E1", "Mon, 01 Jun 2020 10:00:00 GMT", "e1.mp3"})
             Dim f As Form1 = Start(srv, root)
             WriteData(root, "old_netcasts.dat", "Show A", "E1", "e1.mp3")
             WriteData(root, "new_netcasts.dat", Episode("Show A", "E2", "e2.mp3"))
+            ' A file of E3's name is already in the show's folder, so E3 is saved under another name.
+            Directory.CreateDirectory(root & "/netcasts/Show A")
+            File.WriteAllText(root & "/netcasts/Show A/E3.MP3", "kept")
 
             f.get_netcasts()
 
             Assert.Equal({"E2", "E3"}, Records(root, "new_netcasts.dat").Select(Function(r) r(1)))
             Assert.Equal("1", ReadData(root, "netcast_header.dat")(7))
+            Dim e3 As String() = Records(root, "new_netcasts.dat")(1)
+            Assert.Equal("#P0#SX", e3(4))
+            Assert.StartsWith("E3", e3(2))
+            Assert.EndsWith(".mp3", e3(2))
+            Assert.Equal(Mp3(9, 800).Length, New FileInfo(root & "/netcasts/Show A/" & e3(2)).Length)
+            Assert.Equal("kept", File.ReadAllText(root & "/netcasts/Show A/E3.MP3"))
         End Using
     End Sub
 

@@ -243,7 +243,7 @@ Partial Public Class Form1
         Dim alFixRetry As Object
         Dim cnt As Integer
         Dim webRq As Net.WebRequest
-        Dim webRp As Net.WebResponse
+        Dim webRp As Net.WebResponse = Nothing
         Dim IOS As IO.Stream
         Dim foundProxy As System.Net.WebProxy
         Dim fixNetcast, fixTitle As String
@@ -260,6 +260,7 @@ Partial Public Class Form1
         Dim ledg_ext As String
         Dim cnt_item As Integer
         Dim just_downloaded As Boolean
+        Dim feed_read As Boolean
         cBytes = 0
         str_scan = ""
         fixTitle = ""
@@ -284,6 +285,8 @@ Partial Public Class Form1
             If nc_card.status.IndexOf("#SF") > -1 Then
                 alFixRetry = True
                 str_scan = ""
+                just_downloaded = False
+                feed_read = False
                 For Each retry In galHeader
                     If retry.title.Equals(nc_card.netcast) Then
                         str_scan = retry.netcast_url
@@ -291,8 +294,8 @@ Partial Public Class Form1
                     End If
                 Next
 
-                'if REMOVE was set then don't scan
-                If retry.activity_type.IndexOf("REMOVE") = -1 Then
+                'if REMOVE was set, or no header is this netcast's, then don't scan
+                If retry.title.Equals(nc_card.netcast) And retry.activity_type.IndexOf("REMOVE") = -1 Then
                     Try 'to get the xml file and read its contents
 
                         webRq = Net.WebRequest.Create(str_scan)
@@ -313,7 +316,6 @@ Partial Public Class Form1
 
                         xNodes = xReader.SelectNodes("rss/channel/item")
 
-                        just_downloaded = False
                         For Each xNode In xNodes
                             tNode = xNode.SelectSingleNode("title")
                             fixTitle = System.Text.RegularExpressions.Regex.Replace(tNode.InnerText, "[\n]", "")
@@ -343,10 +345,12 @@ Partial Public Class Form1
                                 Exit For
                             End If
                         Next
+                        feed_read = True
                         IOS.Close()
                         webRp.Close()
                     Catch ex As Exception
                         str_scan = ex.ToString
+                        If webRp IsNot Nothing Then webRp.Close()
                     End Try
 
                     If just_downloaded = True Then
@@ -515,8 +519,9 @@ Partial Public Class Form1
                         Catch
                         End Try
 
-                    Else
+                    ElseIf feed_read = True Then
                         'File could not be found in the xml file - mark the netcast as #SFX
+                        'A feed that could not be read leaves the item for the next retry
                         nc_card.status = "#P0#SFX"
                     End If
                     alNetcast(cnt) = nc_card

@@ -177,6 +177,13 @@ Public Class ScanTests
             Assert.Equal({"#P0#SF02"}, left.Cast(Of Netcast_items).Select(Function(i) i.status))
             Assert.Equal({"Show A", "Once", "once.mp3", "Mon, 01 Jun 2020 10:00:00 GMT", "#P0#SF02", "0"}, ReadData(root, "new_netcasts.dat"))
             Assert.Equal({"Show A", "Thrice", "thrice.mp3"}, ReadData(root, "old_netcasts.dat"))
+
+            ' A feed that cannot be fetched says nothing of the episode: it waits for the next retry.
+            srv.Files.TryRemove("a.xml", Nothing)
+            left = f.retryFailed(left)
+            Assert.Equal({"#P0#SF02"}, left.Cast(Of Netcast_items).Select(Function(i) i.status))
+            Assert.Equal({"Show A", "Once", "once.mp3", "Mon, 01 Jun 2020 10:00:00 GMT", "#P0#SF02", "0"}, ReadData(root, "new_netcasts.dat"))
+            Assert.Equal({"Show A", "Thrice", "thrice.mp3"}, ReadData(root, "old_netcasts.dat"))
         End Using
     End Sub
 

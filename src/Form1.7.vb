@@ -213,8 +213,8 @@ Partial Public Class Form1
     End Function
 
     ''' <summary>
-    ''' Downloads aa_url into big_aa.img in the feed's folder. Returns True when that file exists
-    ''' and is not empty.
+    ''' Downloads aa_url into big_aa.img in the feed's folder. Returns True when the download
+    ''' completes and that file is not empty.
     ''' </summary>
     Function downloadFile(ByVal netcast As String, ByVal aa_url As String) As Boolean
         Dim DestFile As String
@@ -270,13 +270,15 @@ Partial Public Class Form1
                 If theStream IsNot Nothing Then theStream.Close()
                 If webResp IsNot Nothing Then webResp.Close()
                 If fs IsNot Nothing Then fs.Close()
+                If fs IsNot Nothing Then File.Delete(path_netcasts & netcast & "\big_aa.img")
             Catch
             End Try
+            Return False
         End Try
 
         Try
-            ' Success is judged only by a non-empty file on disk. If the file cannot be read, the
-            ' result stays False.
+            ' After a download that did not fail, success is judged by a non-empty file on disk. If
+            ' the file cannot be read, the result stays False.
             If FileIO.FileSystem.GetFileInfo(path_netcasts & netcast & "\big_aa.img").Length > 0 Then
                 ok_download = True
             Else

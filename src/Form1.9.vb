@@ -25,7 +25,7 @@ Partial Public Class Form1
         Dim header_title_list As ArrayList
         Dim items_header_out_list As ArrayList
         Dim items_items_out_list As ArrayList
-        Dim li_response_stream As System.Net.WebResponse
+        Dim li_response_stream As System.Net.WebResponse = Nothing
         Dim li_web_request As System.Net.WebRequest
         Dim bytebuffer(20480) As Byte
         Dim bytebuffer_length As Integer
@@ -424,11 +424,9 @@ Partial Public Class Form1
 
         If File.Exists(path_netcasts & items_header.title & "\big_aa.img") Then
             Try
-                Dim aa_rec As New FileStream(path_netcasts & items_header.title & "\big_aa.img", FileMode.Open)
-                aa_image = Image.FromStream(aa_rec)
-                aa_rec.Flush()
-                aa_rec.Close()
-                aa_rec.Dispose()
+                Using aa_rec As New FileStream(path_netcasts & items_header.title & "\big_aa.img", FileMode.Open)
+                    aa_image = New Bitmap(Image.FromStream(aa_rec))
+                End Using
             Catch ex0 As Exception
                 aa_image = My.Resources.logo
             End Try
@@ -581,13 +579,14 @@ Partial Public Class Form1
                         sleep_do(100)
                     Loop
                     lock_aa_gif = True
+                    Dim aa_in As FileStream = Nothing
                     Try
                         File.Delete(path_netcasts & items_header.title & "\small_aa.gif")
 
                         ' The files go through FileStream, as the art is read elsewhere here: a
                         ' Bitmap given a path opens it natively, and under Mono a backslash path
                         ' is not found there.
-                        Dim aa_in As New FileStream(path_netcasts & items_header.title & "\big_aa.img", FileMode.Open, FileAccess.Read)
+                        aa_in = New FileStream(path_netcasts & items_header.title & "\big_aa.img", FileMode.Open, FileAccess.Read)
                         Dim Morgue As New Bitmap(aa_in)
                         Dim Morgue1 As Image = Morgue.GetThumbnailImage(50, 50, Nothing, Nothing)
                         ' Disposing the Bitmap releases its hold on big_aa.img before the file is
@@ -600,6 +599,7 @@ Partial Public Class Form1
                         gif_out.Close()
 
                     Catch ex As Exception
+                        If aa_in IsNot Nothing Then aa_in.Close()
                     End Try
                     lock_aa_gif = False
                 End If
@@ -608,11 +608,9 @@ Partial Public Class Form1
                 Try
                     If File.Exists(path_netcasts & items_header.title & "\big_aa.img") = True Then
                         Try
-                            Dim aa_rec As New FileStream(path_netcasts & items_header.title & "\big_aa.img", FileMode.Open)
-                            aa_image = Image.FromStream(aa_rec)
-                            aa_rec.Flush()
-                            aa_rec.Close()
-                            aa_rec.Dispose()
+                            Using aa_rec As New FileStream(path_netcasts & items_header.title & "\big_aa.img", FileMode.Open)
+                                aa_image = New Bitmap(Image.FromStream(aa_rec))
+                            End Using
                         Catch ex0 As Exception
                             aa_image = My.Resources.logo
                         End Try
@@ -652,7 +650,7 @@ Partial Public Class Form1
                         attr = attr_list.ItemOf("url")
                         items_items_out.file_name = attr.Value
 
-                        If Not items_items_out.file_name.ToLower.IndexOf(".mp3") = 0 Then
+                        If Not items_items_out.file_name.ToLower.IndexOf(".mp3") = -1 Then
                             If Not items_items_out.file_name.ToLower.EndsWith(".mp3") Then
                                 items_items_out.file_name = items_items_out.file_name.Substring(0, items_items_out.file_name.ToLower.LastIndexOf(".mp3") + 4)
                             End If
@@ -685,6 +683,8 @@ Partial Public Class Form1
                 li_response_stream.Close()
 
             Catch ex As Exception
+
+                If li_response_stream IsNot Nothing Then li_response_stream.Close()
 
                 Do While lock_list = True
                     sleep_do(100)

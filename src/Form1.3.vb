@@ -220,6 +220,7 @@ Partial Public Class Form1
         Dim maxCount As Integer = 0
         Dim VBRCheck As Boolean = False
         Dim startPos As Long = 0
+        Dim objFS As FileStream = Nothing
 
         getDuration = "0"
 
@@ -227,7 +228,7 @@ Partial Public Class Form1
             fileSize = FileLen(mp3File)
 
             ' open file to scan and check bitrate
-            Dim objFS As New FileStream(mp3File, FileMode.Open, FileAccess.Read)
+            objFS = New FileStream(mp3File, FileMode.Open, FileAccess.Read)
 
             ' The first pass counts header types in up to 150,000 bytes from the middle of the
             ' file. The result chooses which bit-rate table the second pass uses.
@@ -380,6 +381,7 @@ Partial Public Class Form1
 
         Catch ex As Exception
             'no bitrate info
+            If objFS IsNot Nothing Then objFS.Close()
             duration = CLng((fileSize * 8 / 64) / 1000 * 1000000)
 
             ' This fallback assumes 64 kbps over the whole file: 480,000 bytes gives 60,000,000,

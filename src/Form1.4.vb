@@ -167,7 +167,7 @@ Partial Public Class Form1
                         HH_str = letter.Substring(0, 2)
                         MM_str = letter.Substring(3, 2)
                         SS_str = letter.Substring(6, 2)
-                        If (Val(HH_str) > 0 And Val(HH_str) < 25) And (Val(MM_str) > 0 And Val(MM_str) < 60) And (Val(SS_str) > 0 And Val(SS_str) < 60) Then
+                        If (Val(HH_str) >= 0 And Val(HH_str) < 25) And (Val(MM_str) >= 0 And Val(MM_str) < 60) And (Val(SS_str) >= 0 And Val(SS_str) < 60) Then
                             Time1 = HH_str & ":" & MM_str & ":" & SS_str
                         Else
                             'return a valid time

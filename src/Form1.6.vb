@@ -11,7 +11,7 @@ Partial Public Class Form1
        ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) _
        Handles serialPort.DataReceived
 
-        Dim nc_header As System.Collections.ArrayList = New System.Collections.ArrayList
+        Static nc_header As System.Collections.ArrayList = New System.Collections.ArrayList
         Dim fFolderInfo As CONADefinitions.CONAPI_FOLDER_INFO2
         Dim header_ar As Netcast_header
         Dim recs_ar As Netcast_items
@@ -669,7 +669,7 @@ Partial Public Class Form1
                 serialPort.Write(test_album)
 
             Else
-                For x = 0 To phoneItem.netcast.Length - 1
+                For x = 0 To test_album.Length - 1
                     serialPort.Write(test_album.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
@@ -690,7 +690,7 @@ Partial Public Class Form1
                 serialPort.Write(test_album)
 
             Else
-                For x = 0 To phoneItem.title.Length - 1
+                For x = 0 To test_album.Length - 1
                     serialPort.Write(test_album.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
@@ -710,7 +710,7 @@ Partial Public Class Form1
                 serialPort.Write(test_album)
 
             Else
-                For x = 0 To phoneItem.file_name.Length - 1
+                For x = 0 To test_album.Length - 1
                     serialPort.Write(test_album.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next

@@ -1,6 +1,7 @@
 ''' <summary>
-''' The phone update as far as it runs here: the phone button, the search for the phone's port,
-''' closing the link, and Install on a phone served by the connectivity stand-in.
+''' The phone update: the phone button, the search for the phone's port, closing the link,
+''' Install, and the exchange with the phone over a stand-in link, on a phone served by the
+''' connectivity stand-in.
 ''' </summary>
 Public Class PhoneTests
     Implements IDisposable
@@ -20,6 +21,66 @@ Public Class PhoneTests
     Private Shared Function Private_(ByVal f As Form1, ByVal name As String) As Object
         Return GetType(Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
     End Function
+
+    Private Declare Function dup Lib "libc" (ByVal fd As Integer) As Integer
+
+    ''' <summary>
+    ''' The phone's end of the serial link. Mono's port stream reads and writes a file descriptor,
+    ''' so Form1's port is opened on one end of a local socket; each message the phone sends is
+    ''' handed to port_DataReceived as the port's data event does.
+    ''' </summary>
+    Private Class Phone
+        Implements IDisposable
+
+        Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Private ReadOnly m_form As Form1
+        Private ReadOnly m_port As IO.Ports.SerialPort
+        Private ReadOnly m_pc As New Sockets.TcpClient()
+        Private ReadOnly m_phone As Sockets.Socket
+
+        Public Sub New(ByVal f As Form1)
+            Dim listener As New Sockets.TcpListener(IPAddress.Loopback, 0)
+            listener.Start()
+            m_pc.Connect(CType(listener.LocalEndpoint, IPEndPoint))
+            m_phone = listener.AcceptSocket()
+            listener.Stop()
+            Dim stream As Object = Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(IO.Ports.SerialPort).Assembly.GetType("System.IO.Ports.SerialPortStream"))
+            stream.GetType().GetField("fd", Flags).SetValue(stream, dup(m_pc.Client.Handle.ToInt32()))
+            stream.GetType().GetField("read_timeout", Flags).SetValue(stream, 1000)
+            stream.GetType().GetField("write_timeout", Flags).SetValue(stream, 1000)
+            m_form = f
+            m_port = CType(Private_(f, "_serialPort"), IO.Ports.SerialPort)
+            GetType(IO.Ports.SerialPort).GetField("stream", Flags).SetValue(m_port, stream)
+            GetType(IO.Ports.SerialPort).GetField("is_open", Flags).SetValue(m_port, True)
+            f.expectedSize = 13
+        End Sub
+
+        ''' <summary>Sends one message and returns all that the program wrote back.</summary>
+        Public Function Say(ByVal message As String) As String
+            Dim reply As String = ""
+            m_phone.Send(System.Text.Encoding.ASCII.GetBytes(message))
+            Dim until As Date = Now.AddSeconds(5)
+            While m_port.BytesToRead < message.Length And Now < until
+                Threading.Thread.Sleep(1)
+            End While
+            GetType(Form1).GetMethod("port_DataReceived", Flags).Invoke(m_form, {m_port, Nothing})
+            until = Now.AddMilliseconds(100)
+            While Now < until
+                If m_phone.Available > 0 Then
+                    Dim got(m_phone.Available - 1) As Byte
+                    reply &= System.Text.Encoding.ASCII.GetString(got, 0, m_phone.Receive(got))
+                    until = Now.AddMilliseconds(100)
+                End If
+                Threading.Thread.Sleep(5)
+            End While
+            Return reply
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            m_phone.Close()
+            m_pc.Close()
+        End Sub
+    End Class
 
     <Fact>
     Public Sub Phone_button_without_a_phone_drive_warns_and_does_not_poll()
@@ -98,6 +159,48 @@ Public Class PhoneTests
         Assert.True(Directory.Exists(Path.Combine(phone, "E", "NetcastXpress")))
         Assert.Equal("E:", Global.NetcastXpress.My.MySettings.Default.nx_ph_drive)
         Assert.Equal("E:", phone_drive)
+    End Sub
+
+    <Fact>
+    Public Sub Update_sends_an_episode_of_a_kept_show_with_long_names()
+        Dim title As String = "Long Show " & New String("x"c, 120)
+        Dim file As String = "episode " & New String("1"c, 120) & ".mp3"
+        Dim episodeTitle As String = "First episode " & New String("y"c, 120)
+        Dim phone As String = NewRoot()
+        Directory.CreateDirectory(Path.Combine(phone, "E"))
+        Environment.SetEnvironmentVariable("NX_PHONE_DIR", phone)
+        WriteData(root, "netcast_header.dat", Show("http://127.0.0.1/a.xml", title, "GROUP01 KEEPY"))
+        WriteData(root, "new_netcasts.dat", Episode(title, episodeTitle, file))
+        Directory.CreateDirectory(Path.Combine(root, "netcasts", title))
+        IO.File.WriteAllBytes(Path.Combine(root, "netcasts", title, file), New Byte(999) {})
+        Dim f As Form1 = StartForm1(root)
+        phone_drive = "E:"
+
+        ' Names longer than 128 characters go to the phone cut to 128.
+        Using p As New Phone(f)
+            Assert.Equal("PFR1955.INIT1", p.Say("PFR1955.INIT1"))
+            Assert.Equal("PFR1955.SYNCI", p.Say("PFR1955.SYNCI"))
+            Assert.Equal("PFR1955.SYNCT", p.Say("PFR1955.SYNCT"))
+            Assert.Equal("PFR1955.NEWL1", p.Say("PFR1955.NEWL1"))
+            Assert.Equal("128", p.Say("PFR1955.NEXT1"))
+            Assert.Equal(title.Substring(0, 128), p.Say("PFR1955.REXT1"))
+            Assert.Equal("128", p.Say("PFR1955.NEXT2"))
+            Assert.Equal(episodeTitle.Substring(0, 128), p.Say("PFR1955.REXT2"))
+            Assert.Equal("128", p.Say("PFR1955.NEXT3"))
+            Assert.Equal("episode_" & New String("1"c, 116) & ".mp3", p.Say("PFR1955.REXT3"))
+            Assert.Equal("012", p.Say("PFR1955.NEXT4"))
+            Assert.Equal("01 Jun 20 - ", p.Say("PFR1955.REXT4"))
+            ' The show is kept, so the phone is told to keep the episode.
+            Assert.Equal("008", p.Say("PFR1955.NEXT5"))
+            Assert.Equal("#P0#SX#K", p.Say("PFR1955.REXT5"))
+            Assert.Equal("008", p.Say("PFR1955.NEXT6"))
+            Assert.Equal("60000000", p.Say("PFR1955.REXT6"))
+            Assert.Equal("PFR1955.FILEX", p.Say("PFR1955.FILE1"))
+        End Using
+
+        Assert.True(IO.File.Exists(Path.Combine(phone, "E", "NetcastXpress", "Long_Show_" & New String("x"c, 118), "episode_" & New String("1"c, 116) & ".mp3")))
+        Assert.Equal(Episode(title, episodeTitle, file, "#P0#SS"), ReadData(root, "new_netcasts.dat"))
+        Assert.Equal("Update Complete", f.lblSyncStatus.Text)
     End Sub
 
 End Class

@@ -302,6 +302,11 @@ Partial Public Class Form1
                 sr.Close()
 
             Catch ex As Exception
+                MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)
+                serialPort.Write("PFR1955.SYNCX")
+                closeComm()
+                lock_new_nc = False
+                Exit Sub
             End Try
 
             For Each crap In alPhone_recs
@@ -613,6 +618,8 @@ Partial Public Class Form1
 
                         serialPort.Write("PFR1955.NEWLX")
                         closeComm()
+                        lock_new_nc = False
+                        Exit Sub
 
                     End Try
 
@@ -1126,6 +1133,11 @@ Partial Public Class Form1
                 Catch ex1 As IO.FileNotFoundException
 
                 Catch ex2 As Exception
+                    MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)
+                    serialPort.Write("PFR1955.FILEC")
+                    closeComm()
+                    lock_new_nc = False
+                    Exit Sub
 
                 End Try
 

@@ -203,4 +203,51 @@ Public Class PhoneTests
         Assert.Equal("Update Complete", f.lblSyncStatus.Text)
     End Sub
 
+    <Fact>
+    Public Sub Update_stops_at_a_data_file_it_cannot_read_and_keeps_the_file()
+        Dim phone As String = NewRoot()
+        Directory.CreateDirectory(Path.Combine(phone, "E"))
+        Environment.SetEnvironmentVariable("NX_PHONE_DIR", phone)
+        Directory.CreateDirectory(Path.Combine(root, "netcasts", "Show A"))
+        IO.File.WriteAllBytes(Path.Combine(root, "netcasts", "Show A", "first.mp3"), New Byte(999) {})
+        Dim f As Form1 = StartForm1(root)
+        phone_drive = "E:"
+        Dim list As String = Path.Combine(root, "data", "new_netcasts.dat")
+        Dim before() As String = ReadData(root, "new_netcasts.dat")
+
+        ' The episode list is held open elsewhere for reading (sharing writes only) while it is
+        ' read again after an episode was sent: the update stops and the list stays whole.
+        Using m As Modal = Modal.CloseAll(), p As New Phone(f)
+            Assert.Equal("PFR1955.INIT1", p.Say("PFR1955.INIT1"))
+            Assert.Equal("PFR1955.NEWL1", p.Say("PFR1955.NEWL1"))
+            Assert.Equal("006", p.Say("PFR1955.NEXT1"))
+            Using held As New FileStream(list, FileMode.Open, FileAccess.Read, FileShare.Write)
+                Assert.Equal("PFR1955.FILEC", p.Say("PFR1955.FILE1"))
+            End Using
+            Assert.Contains("problem with the NetcastXpress data files", m.Shown.First())
+        End Using
+        Assert.True(IO.File.Exists(Path.Combine(phone, "E", "NetcastXpress", "Show_A", "first.mp3")))
+        Assert.Equal(before, ReadData(root, "new_netcasts.dat"))
+
+        ' The same while the phone's list is matched with it.
+        Using m As Modal = Modal.CloseAll(), p As New Phone(f)
+            Assert.Equal("PFR1955.INIT1", p.Say("PFR1955.INIT1"))
+            Assert.Equal("PFR1955.SYNCI", p.Say("PFR1955.SYNCI"))
+            Using held As New FileStream(list, FileMode.Open, FileAccess.Read, FileShare.Write)
+                Assert.Equal("PFR1955.SYNCX", p.Say("PFR1955.SYNCT"))
+            End Using
+            Assert.Contains("problem with the NetcastXpress data files", m.Shown.First())
+        End Using
+        Assert.Equal(before, ReadData(root, "new_netcasts.dat"))
+
+        ' The same when the phone asks for the new list: it is told once to stop.
+        Using m As Modal = Modal.CloseAll(), p As New Phone(f)
+            Using held As New FileStream(list, FileMode.Open, FileAccess.Read, FileShare.Write)
+                Assert.Equal("PFR1955.NEWLX", p.Say("PFR1955.NEWL1"))
+            End Using
+            Assert.Contains("problem with the NetcastXpress data files", m.Shown.First())
+        End Using
+        Assert.Equal(before, ReadData(root, "new_netcasts.dat"))
+    End Sub
+
 End Class

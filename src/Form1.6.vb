@@ -421,6 +421,10 @@ Partial Public Class Form1
 
             Catch ex As Exception
 
+                Try
+                    If line IsNot Nothing Then line.Close()
+                Catch
+                End Try
                 serialPort.Write("PFR1955.SYNCX")
                 closeComm()
                 lock_nc_archive = False
@@ -867,12 +871,14 @@ Partial Public Class Form1
                             System.Windows.Forms.Application.DoEvents()
                             lblSyncStatus.Text = "Complete"
                             dispList("Full", recs_ar_pc)
+                            Marshal.FreeHGlobal(lpContent)
                             Exit Sub
                         End If
 
                         Marshal.FreeHGlobal(lpContent)
 
                     Catch
+                        Marshal.FreeHGlobal(lpContent)
 
                     End Try
 
@@ -899,7 +905,7 @@ Partial Public Class Form1
                             Try
 
                                 Dim fs As System.IO.FileStream = New System.IO.FileStream(path_netcasts & phoneItem.netcast & "\big_aa.img", IO.FileMode.Open)
-                                img = System.Drawing.Image.FromStream(fs)
+                                img = New System.Drawing.Bitmap(System.Drawing.Image.FromStream(fs))
                                 fs.Flush()
                                 fs.Close()
                                 fs.Dispose()
@@ -998,12 +1004,14 @@ Partial Public Class Form1
                         System.Windows.Forms.Application.DoEvents()
                         lblSyncStatus.Text = "Update Complete"
                         dispList("Full", recs_ar_pc)
+                        Marshal.FreeHGlobal(lpContent)
                         Exit Sub
                     End If
 
                     Marshal.FreeHGlobal(lpContent)
 
                 Catch
+                    Marshal.FreeHGlobal(lpContent)
                 End Try
 
                 While lock_list = True
@@ -1028,7 +1036,7 @@ Partial Public Class Form1
                         Try
 
                             Dim fs As System.IO.FileStream = New System.IO.FileStream(path_netcasts & phoneItem.netcast & "\big_aa.img", IO.FileMode.Open)
-                            img = System.Drawing.Image.FromStream(fs)
+                            img = New System.Drawing.Bitmap(System.Drawing.Image.FromStream(fs))
                             fs.Flush()
                             fs.Close()
                             fs.Dispose()
@@ -1171,6 +1179,10 @@ Partial Public Class Form1
                     line.Close()
 
                 Catch ex As Exception
+                    Try
+                        If line IsNot Nothing Then line.Close()
+                    Catch
+                    End Try
 
                 End Try
 

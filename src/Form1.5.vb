@@ -111,6 +111,7 @@ Partial Public Class Form1
             If conn_ok = False And My.Computer.Ports.SerialPortNames.IndexOf(bt_port) > -1 Then
                 prt = bt_port
                 Try
+                    If serialPort.IsOpen Then serialPort.Close()
                     With serialPort
                         .PortName = prt
                         .BaudRate = 115200
@@ -122,6 +123,7 @@ Partial Public Class Form1
                     ' from blocking the tick.
                     serialPort.WriteTimeout = 100
                     serialPort.RtsEnable = True
+                    i = 0
                     While retb = False And i < 8
                         Try
                             serialPort.Write("PFR1955.PINGA")

@@ -11,7 +11,7 @@ Partial Public Class Form1
        ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) _
        Handles serialPort.DataReceived
 
-        Dim nc_header As System.Collections.ArrayList = New System.Collections.ArrayList
+        Static nc_header As System.Collections.ArrayList = New System.Collections.ArrayList
         Dim fFolderInfo As CONADefinitions.CONAPI_FOLDER_INFO2
         Dim header_ar As Netcast_header
         Dim recs_ar As Netcast_items
@@ -302,6 +302,11 @@ Partial Public Class Form1
                 sr.Close()
 
             Catch ex As Exception
+                MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)
+                serialPort.Write("PFR1955.SYNCX")
+                closeComm()
+                lock_new_nc = False
+                Exit Sub
             End Try
 
             For Each crap In alPhone_recs
@@ -416,6 +421,10 @@ Partial Public Class Form1
 
             Catch ex As Exception
 
+                Try
+                    If line IsNot Nothing Then line.Close()
+                Catch
+                End Try
                 serialPort.Write("PFR1955.SYNCX")
                 closeComm()
                 lock_nc_archive = False
@@ -613,6 +622,8 @@ Partial Public Class Form1
 
                         serialPort.Write("PFR1955.NEWLX")
                         closeComm()
+                        lock_new_nc = False
+                        Exit Sub
 
                     End Try
 
@@ -669,7 +680,7 @@ Partial Public Class Form1
                 serialPort.Write(test_album)
 
             Else
-                For x = 0 To phoneItem.netcast.Length - 1
+                For x = 0 To test_album.Length - 1
                     serialPort.Write(test_album.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
@@ -690,7 +701,7 @@ Partial Public Class Form1
                 serialPort.Write(test_album)
 
             Else
-                For x = 0 To phoneItem.title.Length - 1
+                For x = 0 To test_album.Length - 1
                     serialPort.Write(test_album.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
@@ -710,7 +721,7 @@ Partial Public Class Form1
                 serialPort.Write(test_album)
 
             Else
-                For x = 0 To phoneItem.file_name.Length - 1
+                For x = 0 To test_album.Length - 1
                     serialPort.Write(test_album.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
@@ -860,12 +871,14 @@ Partial Public Class Form1
                             System.Windows.Forms.Application.DoEvents()
                             lblSyncStatus.Text = "Complete"
                             dispList("Full", recs_ar_pc)
+                            Marshal.FreeHGlobal(lpContent)
                             Exit Sub
                         End If
 
                         Marshal.FreeHGlobal(lpContent)
 
                     Catch
+                        Marshal.FreeHGlobal(lpContent)
 
                     End Try
 
@@ -892,7 +905,7 @@ Partial Public Class Form1
                             Try
 
                                 Dim fs As System.IO.FileStream = New System.IO.FileStream(path_netcasts & phoneItem.netcast & "\big_aa.img", IO.FileMode.Open)
-                                img = System.Drawing.Image.FromStream(fs)
+                                img = New System.Drawing.Bitmap(System.Drawing.Image.FromStream(fs))
                                 fs.Flush()
                                 fs.Close()
                                 fs.Dispose()
@@ -991,12 +1004,14 @@ Partial Public Class Form1
                         System.Windows.Forms.Application.DoEvents()
                         lblSyncStatus.Text = "Update Complete"
                         dispList("Full", recs_ar_pc)
+                        Marshal.FreeHGlobal(lpContent)
                         Exit Sub
                     End If
 
                     Marshal.FreeHGlobal(lpContent)
 
                 Catch
+                    Marshal.FreeHGlobal(lpContent)
                 End Try
 
                 While lock_list = True
@@ -1021,7 +1036,7 @@ Partial Public Class Form1
                         Try
 
                             Dim fs As System.IO.FileStream = New System.IO.FileStream(path_netcasts & phoneItem.netcast & "\big_aa.img", IO.FileMode.Open)
-                            img = System.Drawing.Image.FromStream(fs)
+                            img = New System.Drawing.Bitmap(System.Drawing.Image.FromStream(fs))
                             fs.Flush()
                             fs.Close()
                             fs.Dispose()
@@ -1126,6 +1141,11 @@ Partial Public Class Form1
                 Catch ex1 As IO.FileNotFoundException
 
                 Catch ex2 As Exception
+                    MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)
+                    serialPort.Write("PFR1955.FILEC")
+                    closeComm()
+                    lock_new_nc = False
+                    Exit Sub
 
                 End Try
 
@@ -1159,6 +1179,10 @@ Partial Public Class Form1
                     line.Close()
 
                 Catch ex As Exception
+                    Try
+                        If line IsNot Nothing Then line.Close()
+                    Catch
+                    End Try
 
                 End Try
 

@@ -523,9 +523,9 @@ Partial Public Class Form1
             Exit Function
         End If
 
+        Dim objReader As System.IO.StreamReader = Nothing
         Try
             Dim TextLine As String
-            Dim objReader As System.IO.StreamReader
             Dim cn_a_items As New Netcast_items
             objReader = System.IO.File.OpenText(path_data & new_netcasts)
 
@@ -556,6 +556,10 @@ Partial Public Class Form1
         Catch Err As System.IO.FileNotFoundException
             ' Handle the case where the file cannot be found.
         Catch ex As Exception
+            ' Unread episodes may still belong to this feed, so nothing is removed.
+            If objReader IsNot Nothing Then objReader.Close()
+            MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)
+            Exit Function
         End Try
 
         If remove_sent Then

@@ -232,6 +232,17 @@ Public Class ShowTests
         End Using
         Assert.Equal(2, galHeader.Count)
 
+        ' While another program holds the episode file, the show keeps its folder and waiting episode.
+        Directory.CreateDirectory(Path.Combine(root, "netcasts", "S1"))
+        File.WriteAllText(Path.Combine(root, "netcasts", "S1", "e1.mp3"), "x")
+        Messages.Clear()
+        Using busy As New FileStream(Path.Combine(root, "data", "new_netcasts.dat"), FileMode.Open, FileAccess.Read, FileShare.None), answers As Modal = Answer("Yes")
+            Select1(f, " S1").RemoveNETCASTToolStripMenuItem.PerformClick()
+        End Using
+        Assert.Contains("problem with the NetcastXpress data files", Messages.Last())
+        Assert.Equal({" S1", "     E1", " S2"}, Rows(f))
+        Assert.True(File.Exists(Path.Combine(root, "netcasts", "S1", "e1.mp3")))
+
         Using Answer("Yes")
             Select1(f, " S1").RemoveNETCASTToolStripMenuItem.PerformClick()
         End Using

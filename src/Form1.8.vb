@@ -164,12 +164,12 @@ Partial Public Class Form1
         End Try
 
         Try
-            ' CreateText empties new_netcasts.dat. This is only safe because every record was read
-            ' into newitems first.
-            Dim SR1 As StreamWriter = File.CreateText(path_data & new_netcasts)
             ' Archived records keep only three lines (netcast, title, file name), while current
             ' records keep all six.
             Dim SR2 As StreamWriter = File.AppendText(path_data & old_netcasts)
+            ' CreateText empties new_netcasts.dat. This is only safe because every record was read
+            ' into newitems first and the archive is already open.
+            Dim SR1 As StreamWriter = File.CreateText(path_data & new_netcasts)
 
             For Each netcast In newitems
                 If netcast.title.Equals(sel_item.Text.TrimStart) Then
@@ -200,6 +200,8 @@ Partial Public Class Form1
             SR2.Close()
 
         Catch ex As Exception
+            MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)
+            Return VariantType.Null
         End Try
 
         sel_item.Remove()

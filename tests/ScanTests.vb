@@ -229,6 +229,14 @@ Public Class ScanTests
         f.lv1.Items(1).Selected = True
         Assert.True(f.RemoveEpisodeToolStripMenuItem.Available AndAlso f.PlayEpisodeToolStripMenuItem.Available)
         Assert.False(f.MoveUPToolStripMenuItem.Available OrElse f.RemoveNETCASTToolStripMenuItem.Available)
+        ' While another program holds the archive, the user is told and nothing is removed.
+        Using busy As New FileStream(root & "/data/old_netcasts.dat", FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None), m = Modal.CloseAll()
+            f.RemoveEpisodeToolStripMenuItem.PerformClick()
+            Assert.Contains("problem with the NetcastXpress data files", m.Shown.Single())
+        End Using
+        Assert.Equal({"Waiting", "On phone"}, Records(root, "new_netcasts.dat").Select(Function(r) r(1)))
+        Assert.True(File.Exists(root & "/netcasts/Show A/w.mp3"))
+        Assert.Equal({" Show A", "     Waiting", "     On phone"}, Rows(f))
         f.RemoveEpisodeToolStripMenuItem.PerformClick()
 
         Assert.False(File.Exists(root & "/netcasts/Show A/w.mp3"))

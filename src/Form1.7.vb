@@ -460,7 +460,9 @@ Partial Public Class Form1
     End Function
 
     Private Sub RemoveNETCASTToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RemoveNETCASTToolStripMenuItem.Click
-        remove_netcast()
+        ' A redraw of the list clears its selection but leaves this menu item shown. With no row
+        ' selected the click is ignored, so no show chosen earlier is removed.
+        If lv1.SelectedItems.Count > 0 Then remove_netcast()
     End Sub
 
     ''' <summary>

@@ -97,7 +97,9 @@ Partial Public Class Form1
         ' on it.
         If media_episode.Visible = True Then
             MsgBox("Please stop playing this episode before removing it.", MsgBoxStyle.Information)
-        Else
+        ElseIf lv1.SelectedItems.Count > 0 Then
+            ' A redraw of the list clears its selection but leaves this menu item shown. With no
+            ' row selected the click is ignored, so no row chosen earlier is removed.
             remove_episode()
         End If
     End Sub
@@ -116,6 +118,8 @@ Partial Public Class Form1
             sel_items = lv1.SelectedItems
             sel_item = sel_items.Item(0)
         Catch ex As Exception
+            ' Only a request queued during a scan finds the selection gone, after a redraw; it
+            ' keeps the row chosen when it was queued.
         End Try
 
         ' Green marks an episode not yet on the phone. Any other colour blocks removal.

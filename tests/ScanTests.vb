@@ -249,6 +249,17 @@ Public Class ScanTests
             Assert.Single(m.Shown)
         End Using
         Assert.Equal("On phone", Records(root, "new_netcasts.dat").Single()(1))
+
+        ' A scan pass ends by redrawing the list: no row is selected, yet the menu still offers
+        ' Remove Episode.
+        Using m = Modal.CloseAll()
+            f.get_netcasts()
+            f.get_netcasts()
+            Assert.Empty(f.lv1.SelectedItems)
+            Assert.True(f.RemoveEpisodeToolStripMenuItem.Available)
+            f.RemoveEpisodeToolStripMenuItem.PerformClick()
+            Assert.Empty(m.Shown)
+        End Using
     End Sub
 
     <Fact>

@@ -189,6 +189,14 @@ Public Class ShowTests
         Assert.Equal({" S3", " S2", " S1"}, Rows(f))
         Select1(f, " S1").MoveDOWNToolStripMenuItem.PerformClick()
         Assert.Equal({" S1", " S2", " S3"}, Rows(f))
+
+        ' The move redraws the list: no row is selected, yet the menu still offers Remove Netcast.
+        Messages.Clear()
+        Using Answer("Yes")
+            f.RemoveNETCASTToolStripMenuItem.PerformClick()
+        End Using
+        Assert.Empty(Messages)
+        Assert.Equal({" S1", " S2", " S3"}, Rows(f))
     End Sub
 
     <Fact>

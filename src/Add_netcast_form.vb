@@ -116,13 +116,12 @@ Public Class Add_netcast_form
                 End If
                 Try
                     If IO.File.Exists(path_netcasts + "Temp_nx_aa\big_aa.img") Then
-                        Dim albumFile As IO.FileStream
                         Try
-                            albumFile = New IO.FileStream(path_netcasts + "Temp_nx_aa\big_aa.img", IO.FileMode.Open)
-                            art_image = Image.FromStream(albumFile)
-                            albumFile.Flush()
-                            albumFile.Close()
-                            albumFile.Dispose()
+                            ' The image is copied, as one read from a stream needs that stream
+                            ' open for as long as it is drawn; Using closes the file either way.
+                            Using albumFile As New IO.FileStream(path_netcasts + "Temp_nx_aa\big_aa.img", IO.FileMode.Open)
+                                art_image = New Bitmap(Image.FromStream(albumFile))
+                            End Using
                         Catch ex As Exception
                             art_image = My.Resources.logo
                         End Try

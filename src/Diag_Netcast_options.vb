@@ -68,12 +68,11 @@ Public Class Diag_Netcast_options
             ' if that file is missing or cannot be read.
             If File.Exists(Module1.path_netcasts & stOldHeader.title & "\big_aa.img") Then
                 Try
-                    Dim oFileStream As System.IO.FileStream
-                    oFileStream = New System.IO.FileStream(Module1.path_netcasts & stOldHeader.title & "\big_aa.img", System.IO.FileMode.Open)
-                    img = Drawing.Image.FromStream(oFileStream)
-                    oFileStream.Flush()
-                    oFileStream.Close()
-                    oFileStream.Dispose()
+                    ' The image is copied, as one read from a stream needs that stream open for as
+                    ' long as it is drawn; Using closes the file either way.
+                    Using oFileStream As New System.IO.FileStream(Module1.path_netcasts & stOldHeader.title & "\big_aa.img", System.IO.FileMode.Open)
+                        img = New Bitmap(Drawing.Image.FromStream(oFileStream))
+                    End Using
                 Catch myEx As Exception
                     img = My.Resources.logo
                 End Try

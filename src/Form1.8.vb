@@ -61,14 +61,12 @@ Partial Public Class Form1
             ' if there is album art, display it; if not display RSS logo
             If (File.Exists(path_netcasts & test1.netcast & "\big_aa.img")) Then
 
-                Dim imgStream As FileStream
-
                 Try
-                    imgStream = New FileStream(NetcastXpress.path_netcasts & test1.netcast & "\big_aa.img", FileMode.Open)
-                    pic2 = Image.FromStream(imgStream)
-                    imgStream.Flush()
-                    imgStream.Close()
-                    imgStream.Dispose()
+                    ' The image is copied, as one read from a stream needs that stream open for as
+                    ' long as it is drawn; Using closes the file either way.
+                    Using imgStream As New FileStream(NetcastXpress.path_netcasts & test1.netcast & "\big_aa.img", FileMode.Open)
+                        pic2 = New Bitmap(Image.FromStream(imgStream))
+                    End Using
                 Catch ex As Exception
                     pic2 = My.Resources.logo
                 End Try

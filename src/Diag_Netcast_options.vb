@@ -149,10 +149,10 @@ Public Class Diag_Netcast_options
         End Try
 
         ' get the data from website   
+        Dim response As WebResponse = Nothing
         Try
             Dim myXmlNode As XmlNode
             Dim myWebRequest As WebRequest = WebRequest.Create(stOldHeader.netcast_url)
-            Dim response As WebResponse
             Dim itemNode As XmlNode
             Dim myXmlDocument As XmlDocument
             Dim myXmlNodelist As XmlNodeList
@@ -212,6 +212,7 @@ Public Class Diag_Netcast_options
             stream.Close()
             response.Close()
         Catch myex As Exception
+            If response IsNot Nothing Then response.Close()
             lbl_title.Text = ""
             pnlWait.Visible = False
             MsgBox("Warning! Unable to get Netcast data from the website. Please try later.", MsgBoxStyle.Exclamation)
@@ -262,6 +263,8 @@ Public Class Diag_Netcast_options
                     item_ind = lvItem.Index
                     If lvItem.ForeColor <> Color.Green Then
                         txt_color = Color.DarkOrange
+                    Else
+                        txt_color = Color.Orange
                     End If
                 End If
             Next
@@ -289,6 +292,9 @@ Public Class Diag_Netcast_options
             pnlWait.Visible = False
             Application.DoEvents()
         Catch myex As Exception
+            ' A feed with no usable items ends here, and the wait panel must not stay up.
+            lbl_title.Text = ""
+            pnlWait.Visible = False
         End Try
 
     End Sub
@@ -305,7 +311,7 @@ Public Class Diag_Netcast_options
         Dim sel_date As Date
         Dim sel_episode As Episode_items
         Dim this_header As Netcast_header = stOldHeader
-        Dim stw As StreamWriter
+        Dim stw As StreamWriter = Nothing
         Dim oldheader As Netcast_header
 
         Try
@@ -376,6 +382,7 @@ Public Class Diag_Netcast_options
                     stw.Close()
                 Catch myex As Exception
                     MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)
+                    If stw IsNot Nothing Then stw.Close()
                 End Try
             End If
         Catch myEx As Exception

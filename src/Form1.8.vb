@@ -61,14 +61,12 @@ Partial Public Class Form1
             ' if there is album art, display it; if not display RSS logo
             If (File.Exists(path_netcasts & test1.netcast & "\big_aa.img")) Then
 
-                Dim imgStream As FileStream
-
                 Try
-                    imgStream = New FileStream(NetcastXpress.path_netcasts & test1.netcast & "\big_aa.img", FileMode.Open)
-                    pic2 = Image.FromStream(imgStream)
-                    imgStream.Flush()
-                    imgStream.Close()
-                    imgStream.Dispose()
+                    ' The image is copied, as one read from a stream needs that stream open for as
+                    ' long as it is drawn; Using closes the file either way.
+                    Using imgStream As New FileStream(NetcastXpress.path_netcasts & test1.netcast & "\big_aa.img", FileMode.Open)
+                        pic2 = New Bitmap(Image.FromStream(imgStream))
+                    End Using
                 Catch ex As Exception
                     pic2 = My.Resources.logo
                 End Try
@@ -97,7 +95,9 @@ Partial Public Class Form1
         ' on it.
         If media_episode.Visible = True Then
             MsgBox("Please stop playing this episode before removing it.", MsgBoxStyle.Information)
-        Else
+        ElseIf lv1.SelectedItems.Count > 0 Then
+            ' A redraw of the list clears its selection but leaves this menu item shown. With no
+            ' row selected the click is ignored, so no row chosen earlier is removed.
             remove_episode()
         End If
     End Sub
@@ -116,6 +116,8 @@ Partial Public Class Form1
             sel_items = lv1.SelectedItems
             sel_item = sel_items.Item(0)
         Catch ex As Exception
+            ' Only a request queued during a scan finds the selection gone, after a redraw; it
+            ' keeps the row chosen when it was queued.
         End Try
 
         ' Green marks an episode not yet on the phone. Any other colour blocks removal.
@@ -164,12 +166,12 @@ Partial Public Class Form1
         End Try
 
         Try
-            ' CreateText empties new_netcasts.dat. This is only safe because every record was read
-            ' into newitems first.
-            Dim SR1 As StreamWriter = File.CreateText(path_data & new_netcasts)
             ' Archived records keep only three lines (netcast, title, file name), while current
             ' records keep all six.
             Dim SR2 As StreamWriter = File.AppendText(path_data & old_netcasts)
+            ' CreateText empties new_netcasts.dat. This is only safe because every record was read
+            ' into newitems first and the archive is already open.
+            Dim SR1 As StreamWriter = File.CreateText(path_data & new_netcasts)
 
             For Each netcast In newitems
                 If netcast.title.Equals(sel_item.Text.TrimStart) Then
@@ -200,6 +202,8 @@ Partial Public Class Form1
             SR2.Close()
 
         Catch ex As Exception
+            MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)
+            Return VariantType.Null
         End Try
 
         sel_item.Remove()

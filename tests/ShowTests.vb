@@ -189,6 +189,14 @@ Public Class ShowTests
         Assert.Equal({" S3", " S2", " S1"}, Rows(f))
         Select1(f, " S1").MoveDOWNToolStripMenuItem.PerformClick()
         Assert.Equal({" S1", " S2", " S3"}, Rows(f))
+
+        ' The move redraws the list: no row is selected, yet the menu still offers Remove Netcast.
+        Messages.Clear()
+        Using Answer("Yes")
+            f.RemoveNETCASTToolStripMenuItem.PerformClick()
+        End Using
+        Assert.Empty(Messages)
+        Assert.Equal({" S1", " S2", " S3"}, Rows(f))
     End Sub
 
     <Fact>
@@ -231,6 +239,17 @@ Public Class ShowTests
             f.RemoveNETCASTToolStripMenuItem.PerformClick()
         End Using
         Assert.Equal(2, galHeader.Count)
+
+        ' While another program holds the episode file, the show keeps its folder and waiting episode.
+        Directory.CreateDirectory(Path.Combine(root, "netcasts", "S1"))
+        File.WriteAllText(Path.Combine(root, "netcasts", "S1", "e1.mp3"), "x")
+        Messages.Clear()
+        Using busy As New FileStream(Path.Combine(root, "data", "new_netcasts.dat"), FileMode.Open, FileAccess.Read, FileShare.None), answers As Modal = Answer("Yes")
+            Select1(f, " S1").RemoveNETCASTToolStripMenuItem.PerformClick()
+        End Using
+        Assert.Contains("problem with the NetcastXpress data files", Messages.Last())
+        Assert.Equal({" S1", "     E1", " S2"}, Rows(f))
+        Assert.True(File.Exists(Path.Combine(root, "netcasts", "S1", "e1.mp3")))
 
         Using Answer("Yes")
             Select1(f, " S1").RemoveNETCASTToolStripMenuItem.PerformClick()

@@ -330,7 +330,8 @@ Partial Public Class Form1
     End Sub
 
     Private Sub MoveUPToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MoveUPToolStripMenuItem.Click
-        move_up()
+        ' With no row selected after a redraw the click is ignored, as for Remove Netcast.
+        If lv1.SelectedItems.Count > 0 Then move_up()
     End Sub
 
     ''' <summary>
@@ -401,7 +402,8 @@ Partial Public Class Form1
     End Function
 
     Private Sub MoveDOWNToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MoveDOWNToolStripMenuItem.Click
-        move_down()
+        ' With no row selected after a redraw the click is ignored, as for Remove Netcast.
+        If lv1.SelectedItems.Count > 0 Then move_down()
     End Sub
 
     Function move_down() As VariantType
@@ -634,7 +636,8 @@ Partial Public Class Form1
     End Function
 
     Private Sub NetcastOptionsToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles NetcastOptionsToolStripMenuItem.Click
-        netcast_options()
+        ' With no row selected after a redraw the click is ignored, as for Remove Netcast.
+        If lv1.SelectedItems.Count > 0 Then netcast_options()
     End Sub
 
     Function netcast_options() As VariantType

@@ -190,12 +190,13 @@ Public Class ShowTests
         Select1(f, " S1").MoveDOWNToolStripMenuItem.PerformClick()
         Assert.Equal({" S1", " S2", " S3"}, Rows(f))
 
-        ' The move redraws the list: no row is selected, yet the menu still offers Remove Netcast.
+        ' The move redraws the list: no row is selected, yet the menu still offers Remove Netcast and Move.
         Messages.Clear()
         Using Answer("Yes")
             f.RemoveNETCASTToolStripMenuItem.PerformClick()
         End Using
         Assert.Empty(Messages)
+        f.MoveUPToolStripMenuItem.PerformClick()
         Assert.Equal({" S1", " S2", " S3"}, Rows(f))
     End Sub
 

@@ -47,6 +47,19 @@ Public Class ScanTests
         Return t
     End Function
 
+    ''' <summary>Scans while another program holds the header file; it lets go while the one warning is shown.</summary>
+    Private Shared Sub ScanWithHeaderHeld(ByVal f As Form1, ByVal root As String)
+        Using held As New FileStream(Path.Combine(root, "data", "netcast_header.dat"), FileMode.Open, FileAccess.ReadWrite, FileShare.None),
+              letGo As New Modal(Function(dlg)
+                                     held.Dispose()
+                                     dlg.Close()
+                                     Return True
+                                 End Function)
+            f.get_netcasts()
+            Assert.Single(letGo.Shown)
+        End Using
+    End Sub
+
     Private Shared Function Records(ByVal root As String, ByVal name As String) As List(Of String())
         Dim l As String() = ReadData(root, name)
         Dim n As Integer = If(name = "old_netcasts.dat", 3, 6)
@@ -105,15 +118,7 @@ Public Class ScanTests
             ' while the warning is shown: the show stays in the file.
             f = StartForm1(root)
             m.Dispose()
-            Using held As New FileStream(Path.Combine(root, "data", "netcast_header.dat"), FileMode.Open, FileAccess.ReadWrite, FileShare.None),
-                  letGo As New Modal(Function(dlg)
-                                         held.Dispose()
-                                         dlg.Close()
-                                         Return True
-                                     End Function)
-                f.get_netcasts()
-                Assert.Single(letGo.Shown)
-            End Using
+            ScanWithHeaderHeld(f, root)
             Assert.Equal(Show(srv.Root & "a.xml", "Show A").Take(2), ReadData(root, "netcast_header.dat").Take(2))
             Assert.Equal(8, ReadData(root, "netcast_header.dat").Length)
         End Using
@@ -308,15 +313,7 @@ Public Class ScanTests
         Dim f As Form1 = StartForm1(root)
 
         ' Held by another program while the removal reads it, let go while the warning is shown.
-        Using held As New FileStream(Path.Combine(root, "data", "netcast_header.dat"), FileMode.Open, FileAccess.ReadWrite, FileShare.None),
-              letGo As New Modal(Function(dlg)
-                                     held.Dispose()
-                                     dlg.Close()
-                                     Return True
-                                 End Function)
-            f.get_netcasts()
-            Assert.Single(letGo.Shown)
-        End Using
+        ScanWithHeaderHeld(f, root)
         Dim left As String() = ReadData(root, "netcast_header.dat")
         Assert.Equal(8, left.Length)
         Assert.Equal("Show B", left(1))

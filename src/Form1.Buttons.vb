@@ -85,10 +85,10 @@ Partial Public Class Form1
         ' The progress panel follows the row being fetched and moves only when that row's Y
         ' changes.
         If Me.progPanel.Visible = True Then
-            Dim pos_y As Point
-            pos_y = Me.getncItem.Position
+            Dim item_pos As Point
+            item_pos = Me.getncItem.Position
 
-            If pos_y.Y <> Me.getncItem_pos_y Then
+            If item_pos.Y <> Me.getncItem_pos_y Then
                 ' Item positions are relative to lv1, so lv1's Y is added, e.g. a row at 40 in a
                 ' list at 100 puts the panel at 140.
                 Me.progPanel.Top = getncItem.Position.Y + Me.lv1.Location.Y
@@ -153,7 +153,7 @@ Partial Public Class Form1
         Dim safeStrTot As String = ""
         Dim ac As Integer = 0
         Dim char1 As Char = ""
-        Dim run_camp As Boolean = True
+        Dim checking As Boolean = True
 
         ' A long name ending in .mp3 keeps its extension: 200 characters become the first 124 plus
         ' ".mp3", 128 in all. Any case of the extension comes back as lowercase ".mp3".
@@ -171,7 +171,7 @@ Partial Public Class Form1
         For ac = 0 To rawStr.Length - 1
             char1 = rawStr.Substring(ac, 1)
             ' Every branch exits the While, so the body runs once per character.
-            While run_camp
+            While checking
                 ' ASCII letters, digits, '.', '_' and '-' are kept in both modes; accented and
                 ' other non-ASCII letters fall through and are replaced.
                 If (char1 >= "A" And char1 <= "Z") Or (char1 >= "a" And char1 <= "z") Or (char1 >= "0" And char1 <= "9") Or char1 = "." Or char1 = "_" Or char1 = "-" Then
@@ -436,7 +436,6 @@ Partial Public Class Form1
     ''' When playback stops, the player, cover art and label are hidden and the media is closed.
     ''' </summary>
     Private Sub media_episode_PlayStateChange(ByVal sender As Object, ByVal e As AxWMPLib._WMPOCXEvents_PlayStateChangeEvent) Handles media_episode.PlayStateChange
-        Dim no_err As String = ""
         Select Case media_episode.playState
             Case WMPLib.WMPPlayState.wmppsStopped
                 Me.wm_art.Visible = False

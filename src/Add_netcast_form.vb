@@ -11,7 +11,6 @@ Public Class Add_netcast_form
         Dim stNetcast_items As New Netcast_items
         Dim art_image As Image
         Dim node_image As Xml.XmlNode
-        Dim j As Integer = 0
         Dim keeploop_art As Boolean = True
 
         lbl_title.Text = "Connecting ...."
@@ -130,8 +129,6 @@ Public Class Add_netcast_form
                     End If
                     PictureBox1.Image = art_image
                 Catch ex As Exception
-                    Dim a As String = ex.ToString
-                    a = ""
 
                 End Try
                 Application.DoEvents()

@@ -7,11 +7,11 @@ Public Class Add_netcast_form
 
         Dim cursor_cnt As Integer
         Dim lstItem As ListViewItem
-        Dim build_list As Boolean = False
+        Dim has_non_mp3 As Boolean = False
         Dim stNetcast_items As New Netcast_items
         Dim art_image As Image
         Dim node_image As Xml.XmlNode
-        Dim keeploop_art As Boolean = True
+        Dim tint_row As Boolean = True
 
         lbl_title.Text = "Connecting ...."
         pnlWait.Visible = True
@@ -187,7 +187,7 @@ Public Class Add_netcast_form
                     file_name = file_name.Substring(file_size, 3)
                     ' This only records that a non-mp3 item exists; the item is still listed, and
                     ' the warning comes after the load.
-                    If Not file_name.ToLower.Equals("mp3") Then build_list = True
+                    If Not file_name.ToLower.Equals("mp3") Then has_non_mp3 = True
                     lstItem = lvAddNetcast.Items.Add(stNetcast_items.title)
                     lstItem.SubItems.Add(stNetcast_items.pub_date)
                     lstItem.SubItems.Add(file_name)
@@ -200,7 +200,7 @@ Public Class Add_netcast_form
             End Try
 
             'check if we have non-mp3 as we dont like that either
-            If build_list Then MsgBox("Warning! There are episodes in this Netcast that are not in mp3 format. NetcastXpress will skip non mp3 episodes.", MsgBoxStyle.Exclamation)
+            If has_non_mp3 Then MsgBox("Warning! There are episodes in this Netcast that are not in mp3 format. NetcastXpress will skip non mp3 episodes.", MsgBoxStyle.Exclamation)
 
             Try
                 ' Rows get alternating background colours, starting with the tinted colour on row
@@ -208,12 +208,12 @@ Public Class Add_netcast_form
                 While cursor_cnt < lvAddNetcast.Items.Count
                     lstItem = lvAddNetcast.Items.Item(cursor_cnt)
                     'colour the background. Makes the list easier to read
-                    If keeploop_art Then
+                    If tint_row Then
                         lstItem.BackColor = Color.FromArgb(239, 236, 188)
-                        keeploop_art = False
+                        tint_row = False
                     Else
                         lstItem.BackColor = Color.White
-                        keeploop_art = True
+                        tint_row = True
                     End If
                     cursor_cnt = cursor_cnt + 1
                 End While

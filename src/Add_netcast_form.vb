@@ -53,13 +53,13 @@ Public Class Add_netcast_form
                 'get the list of episodes and build the list
                 nodelist = doc.SelectNodes("rss/channel/item")
                 Dim file_name As String = ""
-                Dim file_type As Integer = 0
-                Dim file_size As Integer = 0
+                Dim tag_pos As Integer = 0
+                Dim cut_pos As Integer = 0
                 Dim net_file As String = ""
                 Dim t_node As Xml.XmlNode = doc.SelectSingleNode("rss/channel")
                 net_file = ""
-                file_size = 0
-                file_type = 0
+                cut_pos = 0
+                tag_pos = 0
                 Try
                     If Not IO.Directory.Exists(path_netcasts + "Temp_nx_aa") Then
                         IO.Directory.CreateDirectory(path_netcasts + "Temp_nx_aa")
@@ -70,23 +70,23 @@ Public Class Add_netcast_form
                 Catch ex As Exception
 
                 End Try
-                file_type = t_node.OuterXml.ToString.IndexOf("itunes:image href=""")
-                If file_type > -1 Then
+                tag_pos = t_node.OuterXml.ToString.IndexOf("itunes:image href=""")
+                If tag_pos > -1 Then
                     ' The offset 19 is the length of the text `itunes:image href="`. If the match
                     ' starts at 100, the URL starts at 119 and runs up to the next quote.
-                    file_size = t_node.OuterXml.ToString.IndexOf(""""c, file_type + 19)
-                    net_file = t_node.OuterXml.ToString.Substring(file_type + 19, file_size - (file_type + 19))
+                    cut_pos = t_node.OuterXml.ToString.IndexOf(""""c, tag_pos + 19)
+                    net_file = t_node.OuterXml.ToString.Substring(tag_pos + 19, cut_pos - (tag_pos + 19))
                     If Not Form1.downloadFile("Temp_nx_aa", net_file) Then net_file = ""
                 End If
 
                 ' Each source of cover art is tried only while net_file is empty. A failed
                 ' download clears it, so the next source gets its turn.
                 If net_file.Equals("") Then
-                    file_type = t_node.OuterXml.ToString.IndexOf("media:thumbnail url=""")
-                    If file_type > -1 Then
+                    tag_pos = t_node.OuterXml.ToString.IndexOf("media:thumbnail url=""")
+                    If tag_pos > -1 Then
                         ' The offset 21 is the length of the text `media:thumbnail url="`.
-                        file_size = t_node.OuterXml.ToString.IndexOf(""""c, file_type + 21)
-                        net_file = t_node.OuterXml.ToString.Substring(file_type + 21, file_size - (file_type + 21))
+                        cut_pos = t_node.OuterXml.ToString.IndexOf(""""c, tag_pos + 21)
+                        net_file = t_node.OuterXml.ToString.Substring(tag_pos + 21, cut_pos - (tag_pos + 21))
                         If Not Form1.downloadFile("Temp_nx_aa", net_file) Then net_file = ""
                     End If
                 End If
@@ -101,14 +101,14 @@ Public Class Add_netcast_form
                     End Try
                 End If
                 If net_file.Equals("") Then
-                    file_type = t_node.OuterXml.ToString.IndexOf("itunes:link rel=""image")
-                    If file_type > -1 Then
-                        file_type = t_node.OuterXml.ToString.IndexOf("href=""", file_type)
-                        If file_type > -1 Then
+                    tag_pos = t_node.OuterXml.ToString.IndexOf("itunes:link rel=""image")
+                    If tag_pos > -1 Then
+                        tag_pos = t_node.OuterXml.ToString.IndexOf("href=""", tag_pos)
+                        If tag_pos > -1 Then
                             ' The offset 6 is the length of the text `href="`. The search starts
                             ' at the `itunes:link` match, so it finds that tag's href.
-                            file_size = t_node.OuterXml.ToString.IndexOf(""""c, file_type + 6)
-                            net_file = t_node.OuterXml.ToString.Substring(file_type + 6, file_size - (file_type + 6))
+                            cut_pos = t_node.OuterXml.ToString.IndexOf(""""c, tag_pos + 6)
+                            net_file = t_node.OuterXml.ToString.Substring(tag_pos + 6, cut_pos - (tag_pos + 6))
                             If Not Form1.downloadFile("Temp_nx_aa", net_file) Then net_file = ""
                         End If
                     End If
@@ -179,12 +179,12 @@ Public Class Add_netcast_form
                 'now update the display with the data in the correct order
                 For Each stNetcast_items In alNetcasts
                     file_name = stNetcast_items.file_name
-                    file_size = file_name.LastIndexOf(".") + 1
+                    cut_pos = file_name.LastIndexOf(".") + 1
                     ' These are the three characters after the last dot, e.g. "ep12.mp3?x=1" gives
                     ' "mp3". With no dot it takes the first three characters of the URL. With
                     ' fewer than three characters after the dot, Substring throws and the
                     ' connection warning is shown.
-                    file_name = file_name.Substring(file_size, 3)
+                    file_name = file_name.Substring(cut_pos, 3)
                     ' This only records that a non-mp3 item exists; the item is still listed, and
                     ' the warning comes after the load.
                     If Not file_name.ToLower.Equals("mp3") Then has_non_mp3 = True

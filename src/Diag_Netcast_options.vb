@@ -25,7 +25,7 @@ Public Class Diag_Netcast_options
     Dim keep_val As Boolean = False
 
     Private Sub Diag_Netcast_optionsa_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim strOldTitle As String = ""
+        Dim strValue As String = ""
         Dim st As Integer = 0
         Dim img As Image
 
@@ -47,15 +47,15 @@ Public Class Diag_Netcast_options
             ' so Apply always saves.
             If stOldHeader.activity_type.IndexOf("GROUP") > -1 Then
                 st = stOldHeader.activity_type.IndexOf("GROUP")
-                strOldTitle = stOldHeader.activity_type.Substring(st + 5, 2)
-                num_group.Value = Int32.Parse(strOldTitle)
-                group_val = Int32.Parse(strOldTitle)
+                strValue = stOldHeader.activity_type.Substring(st + 5, 2)
+                num_group.Value = Int32.Parse(strValue)
+                group_val = Int32.Parse(strValue)
             End If
 
             If stOldHeader.activity_type.IndexOf("KEEP") > -1 Then
                 st = stOldHeader.activity_type.IndexOf("KEEP")
-                strOldTitle = stOldHeader.activity_type.Substring(st + 4, 1)
-                If strOldTitle = "Y" Then
+                strValue = stOldHeader.activity_type.Substring(st + 4, 1)
+                If strValue = "Y" Then
                     check_keep.Checked = True
                     keep_val = True
                 Else

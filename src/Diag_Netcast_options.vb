@@ -98,16 +98,16 @@ Public Class Diag_Netcast_options
     Private Sub Diag_Netcast_options_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         Dim this_episode As New Episode_items
         Dim this_title As String = ""
-        Dim this_url As String = ""
-        Dim strolddate As ArrayList
+        Dim this_netcast As String = ""
+        Dim prev_titles As ArrayList
         Dim ind As Integer = 0
         Dim lvItem As ListViewItem
         Dim txt_color As Color
         Dim item As ListViewItem
         Dim reader As StreamReader
-        Dim no_date As Boolean = True
+        Dim tint_row As Boolean = True
 
-        strolddate = New ArrayList
+        prev_titles = New ArrayList
         txt_color = Color.Orange
 
         lbl_title.Text = "Connecting ...."
@@ -121,14 +121,14 @@ Public Class Diag_Netcast_options
             ' episode title. A missing file marks no episodes.
             reader = File.OpenText(Module1.path_data & "new_netcasts.dat")
             While reader.Peek >= 0
-                this_url = reader.ReadLine
+                this_netcast = reader.ReadLine
                 this_title = reader.ReadLine
                 reader.ReadLine()
                 reader.ReadLine()
                 reader.ReadLine()
                 reader.ReadLine()
-                If this_url.Equals(stOldHeader.title) Then
-                    strolddate.Add(this_title)
+                If this_netcast.Equals(stOldHeader.title) Then
+                    prev_titles.Add(this_title)
                 End If
             End While
             reader.Close()
@@ -137,11 +137,11 @@ Public Class Diag_Netcast_options
         Try
             reader = File.OpenText(Module1.path_data & "old_netcasts.dat")
             While reader.Peek >= 0
-                this_url = reader.ReadLine
+                this_netcast = reader.ReadLine
                 this_title = reader.ReadLine
                 reader.ReadLine()
-                If this_url.Equals(stOldHeader.title) Then
-                    strolddate.Add(this_title)
+                If this_netcast.Equals(stOldHeader.title) Then
+                    prev_titles.Add(this_title)
                 End If
             End While
             reader.Close()
@@ -251,7 +251,7 @@ Public Class Diag_Netcast_options
                 lvItem.SubItems.Add(tmpType)
 
                 ' mark any previously selected episode in green
-                For Each this_title In strolddate
+                For Each this_title In prev_titles
                     If this_episode.title.Equals(this_title) Then
                         lvItem.ForeColor = Color.Green
                         Exit For
@@ -271,12 +271,12 @@ Public Class Diag_Netcast_options
             ' Set the list item color
             Do While ind < lvAddNetcast.Items.Count
                 item = lvAddNetcast.Items(ind)
-                If no_date Then
+                If tint_row Then
                     item.BackColor = Color.FromArgb(239, 236, 188)
-                    no_date = False
+                    tint_row = False
                 Else
                     item.BackColor = Color.White
-                    no_date = True
+                    tint_row = True
                 End If
                 ind += 1
             Loop

@@ -84,7 +84,7 @@ Public Class config_form
             CONADeviceManagement.CONAGetDevices(hDM, 1, buffer)
             device = CType(Marshal.PtrToStructure(buffer, GetType(CONADefinitions.CONAPI_DEVICE)), CONADefinitions.CONAPI_DEVICE)
             Marshal.FreeHGlobal(buffer)
-            If CONAFileSystem.CONAOpenFS(device.pstrSerialNumber, media, hFS, deviceID) = 0 Then
+            If CONAFileSystem.CONAOpenFS(device.pstrSerialNumber, media, hFS, deviceID) = CONA_OK Then
                 rc = CONAFileSystem.CONACreateFolder(hFS, phone_data_dir, "\\" & cmbDrive.Text)
                 CONAFileSystem.CONACloseFS(hFS)
             End If
@@ -92,7 +92,7 @@ Public Class config_form
         CONADeviceManagement.CONACloseDM(hDM)
         ConnAPI.CONAUninitialize(0)
 
-        If rc = 0 Then
+        If rc = CONA_OK Then
             My.Settings.nx_ph_drive = cmbDrive.Text
             My.Settings.Save()
             phone_drive = cmbDrive.Text

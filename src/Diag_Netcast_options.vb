@@ -24,7 +24,7 @@ Public Class Diag_Netcast_options
     Dim group_val As Integer = 0
     Dim keep_val As Boolean = False
 
-    Private Sub Diag_Netcast_optionsa_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Diag_Netcast_options_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim strValue As String = ""
         Dim st As Integer = 0
         Dim img As Image

@@ -19,8 +19,8 @@ Partial Public Class Form1
     Function get_netcasts() As Integer
 
         Dim aa_image As Image
-        Dim b1 As Boolean
-        Dim dir_id As ArrayList
+        Dim item_pending As Boolean
+        Dim remove_indexes As ArrayList
         Dim get_cover_art As Boolean
         Dim header_title_list As ArrayList
         Dim items_header_out_list As ArrayList
@@ -43,7 +43,7 @@ Partial Public Class Form1
         Dim temp_url_items As String = ""
 
         Dim dummy_items As Netcast_items
-        Dim dummy_active_list As ArrayList
+        Dim headers_copy As ArrayList
         Dim saved_headers As ArrayList
         Dim active_list As ArrayList
         Dim new_items As ArrayList
@@ -67,7 +67,7 @@ Partial Public Class Form1
         Dim queue_dur As Long
         Dim temp_scan_date As Date
         Dim rx As Integer
-        Dim temp_dir_total As Integer
+        Dim header_index As Integer
         Dim scan_index As Integer
         Dim cnt_header As Integer
         Dim list_pos As Integer
@@ -82,7 +82,7 @@ Partial Public Class Form1
         Dim find_netcast_flag As Integer
         Dim max_group_programmes As Integer
 
-        dir_id = New ArrayList
+        remove_indexes = New ArrayList
         header_title_list = New ArrayList
         items_header_out_list = New ArrayList
         items_items_out_list = New ArrayList
@@ -102,7 +102,7 @@ Partial Public Class Form1
         ledger_flag = False
         bytebuffer_length = 0
         get_cover_art = False
-        dummy_active_list = New ArrayList
+        headers_copy = New ArrayList
         dummy_items = New Netcast_items
         file_extn = ""
         text_item = ""
@@ -111,7 +111,7 @@ Partial Public Class Form1
         total_dur = 0
         owners_num = 0
         size_error = 0
-        b1 = False
+        item_pending = False
         x2d = 0
         rx = 0
         list_pos = 0
@@ -159,7 +159,7 @@ Partial Public Class Form1
 
         'Set up the search array
 
-        temp_dir_total = 0
+        header_index = 0
 
         For Each items_header In galHeader
 
@@ -172,45 +172,45 @@ Partial Public Class Form1
                 For Each dummy_items In active_list
                     If ((dummy_items.netcast.Equals(items_header.title) And (dummy_items.status.IndexOf("#SP") = -1)) And (dummy_items.status.IndexOf("#SF") <= -1)) Then
 
-                        b1 = True
+                        item_pending = True
 
                         Exit For
 
                     End If
                 Next
 
-                If b1 = False Then dir_id.Add(temp_dir_total)
+                If item_pending = False Then remove_indexes.Add(header_index)
 
             End If
 
-            b1 = False
+            item_pending = False
 
-            temp_dir_total = temp_dir_total + 1
+            header_index = header_index + 1
         Next
 
         'Set up the new netcast header list
 
-        If (dir_id.Count > 0) Then
+        If (remove_indexes.Count > 0) Then
 
             ' The headers are copied first because galHeader is cleared and rebuilt on each
-            ' removal below. The indexes in dir_id refer to this copy.
-            dummy_active_list.Clear()
+            ' removal below. The indexes in remove_indexes refer to this copy.
+            headers_copy.Clear()
 
             For Each items_header In galHeader
-                dummy_active_list.Add(items_header)
+                headers_copy.Add(items_header)
             Next
 
-            For Each temp_dir_total In dir_id
+            For Each header_index In remove_indexes
 
-                items_header = CType(dummy_active_list(temp_dir_total), Netcast_header)
+                items_header = CType(headers_copy(header_index), Netcast_header)
 
                 Try
-                    Dim dup_array() As String
+                    Dim folder_files() As String
                     ' Files are deleted first because Directory.Delete without recursion fails on
                     ' a non-empty folder. Failures in either step are ignored.
-                    dup_array = Directory.GetFiles(path_netcasts & items_header.title)
-                    For Each dup_string As String In dup_array
-                        File.Delete(dup_string)
+                    folder_files = Directory.GetFiles(path_netcasts & items_header.title)
+                    For Each folder_file As String In folder_files
+                        File.Delete(folder_file)
                     Next
                 Catch
                 End Try
@@ -290,7 +290,7 @@ Partial Public Class Form1
 
                     sw1.Close()
 
-                Catch sex1 As Exception
+                Catch ex As Exception
 
                     MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)
 
@@ -302,7 +302,7 @@ Partial Public Class Form1
 
             Next
 
-            dummy_active_list.Clear()
+            headers_copy.Clear()
 
         End If
 

@@ -25,8 +25,8 @@ Partial Public Class Form1
         Dim header_title_list As ArrayList
         Dim items_header_out_list As ArrayList
         Dim items_items_out_list As ArrayList
-        Dim li_response_stream As System.Net.WebResponse = Nothing
-        Dim li_web_request As System.Net.WebRequest
+        Dim web_response As System.Net.WebResponse = Nothing
+        Dim feed_request As System.Net.WebRequest
         Dim bytebuffer(20480) As Byte
         Dim bytebuffer_length As Integer
 
@@ -48,9 +48,9 @@ Partial Public Class Form1
         Dim active_list As ArrayList
         Dim new_items As ArrayList
         Dim repair_out As ArrayList
-        Dim aa_extension As String
+        Dim aa_url As String
         Dim file_extn As String
-        Dim x2d As Integer
+        Dim match_pos As Integer
         Dim item_node As XmlNode
         Dim node_search As XmlNode
         Dim attr_list As XmlAttributeCollection
@@ -66,7 +66,7 @@ Partial Public Class Form1
         Dim total_dur As Long
         Dim queue_dur As Long
         Dim temp_scan_date As Date
-        Dim rx As Integer
+        Dim quote_pos As Integer
         Dim header_index As Integer
         Dim scan_index As Integer
         Dim cnt_header As Integer
@@ -75,7 +75,7 @@ Partial Public Class Form1
         Dim size_error As Integer
 
         Dim attr As XmlAttribute
-        Dim ScanNode As XmlNodeList
+        Dim item_nodes As XmlNodeList
         Dim ledger_ok As Boolean
         Dim ledger_flag As Boolean
         Dim sync_flag As Boolean
@@ -106,14 +106,14 @@ Partial Public Class Form1
         dummy_items = New Netcast_items
         file_extn = ""
         text_item = ""
-        aa_extension = ""
+        aa_url = ""
         ledger_ok = False
         total_dur = 0
         owners_num = 0
         size_error = 0
         item_pending = False
-        x2d = 0
-        rx = 0
+        match_pos = 0
+        quote_pos = 0
         list_pos = 0
         active_list = New ArrayList()
         new_items = New ArrayList
@@ -403,9 +403,9 @@ Partial Public Class Form1
             loop_complete_flag = True
             lock_list = False
 
-            Dim fake_array As New ArrayList
+            Dim empty_list As New ArrayList
             If conn_ok = False Then
-                dispList("FULL", fake_array)
+                dispList("FULL", empty_list)
                 Application.DoEvents()
             End If
 
@@ -466,7 +466,7 @@ Partial Public Class Form1
             Application.DoEvents()
 
             Try
-                li_web_request = System.Net.WebRequest.Create(items_header.netcast_url)
+                feed_request = System.Net.WebRequest.Create(items_header.netcast_url)
 
                 ' The proxy is used unless proxy_port holds the literal "No Proxy". The True
                 ' argument bypasses the proxy for local addresses.
@@ -474,11 +474,11 @@ Partial Public Class Form1
                     Dim prxy As WebProxy
                     prxy = New WebProxy(proxy_addr & ":" & proxy_port, True)
                     prxy.Credentials = New NetworkCredential(proxy_uid, proxy_pwd)
-                    li_web_request.Proxy = CType(prxy, IWebProxy)
+                    feed_request.Proxy = CType(prxy, IWebProxy)
                 End If
 
-                li_response_stream = li_web_request.GetResponse()
-                lstream = li_response_stream.GetResponseStream
+                web_response = feed_request.GetResponse()
+                lstream = web_response.GetResponseStream
 
                 Dim pageDoc As XmlDocument
                 pageDoc = New XmlDocument()
@@ -493,9 +493,9 @@ Partial Public Class Form1
                 ' below then throws into the outer catch, which marks the connection as failed.
                 item_node = pageDoc.SelectSingleNode("rss/channel")
 
-                aa_extension = ""
-                x2d = 0
-                rx = 0
+                aa_url = ""
+                match_pos = 0
+                quote_pos = 0
 
                 Do While lock_list = True
                     sleep_do(100)
@@ -522,56 +522,56 @@ Partial Public Class Form1
 
                 ' Cover art is tried in this order: itunes:image, media:thumbnail, image/url, then
                 ' itunes:link rel="image". The first that downloadFile accepts wins. 19 is the
-                ' length of itunes:image href=" including the quote, so the URL runs from x2d + 19
-                ' up to the next quote. The search is over the raw channel XML, so only this exact
-                ' attribute spelling and spacing match.
-                x2d = (item_node.OuterXml.ToString.IndexOf("itunes:image href=" & Chr(34)))
-                If x2d > -1 Then
-                    rx = item_node.OuterXml.ToString.IndexOf(Chr(34), x2d + 19)
-                    aa_extension = item_node.OuterXml.ToString.Substring(x2d + 19, rx - (x2d + 19))
-                    If downloadFile(items_header.title, aa_extension) = False Then aa_extension = ""
+                ' length of itunes:image href=" including the quote, so the URL runs from
+                ' match_pos + 19 up to the next quote. The search is over the raw channel XML, so
+                ' only this exact attribute spelling and spacing match.
+                match_pos = (item_node.OuterXml.ToString.IndexOf("itunes:image href=" & Chr(34)))
+                If match_pos > -1 Then
+                    quote_pos = item_node.OuterXml.ToString.IndexOf(Chr(34), match_pos + 19)
+                    aa_url = item_node.OuterXml.ToString.Substring(match_pos + 19, quote_pos - (match_pos + 19))
+                    If downloadFile(items_header.title, aa_url) = False Then aa_url = ""
                 End If
 
-                If aa_extension.Equals("") Then
-                    x2d = (item_node.OuterXml.ToString.IndexOf("media:thumbnail url=" & Chr(34)))
-                    If x2d > -1 Then
+                If aa_url.Equals("") Then
+                    match_pos = (item_node.OuterXml.ToString.IndexOf("media:thumbnail url=" & Chr(34)))
+                    If match_pos > -1 Then
                         ' 21 is the length of media:thumbnail url=" including the quote.
-                        rx = item_node.OuterXml.ToString.IndexOf(Chr(34), x2d + 21)
-                        aa_extension = item_node.OuterXml.ToString.Substring(x2d + 21, rx - (x2d + 21))
-                        If downloadFile(items_header.title, aa_extension) = False Then aa_extension = ""
+                        quote_pos = item_node.OuterXml.ToString.IndexOf(Chr(34), match_pos + 21)
+                        aa_url = item_node.OuterXml.ToString.Substring(match_pos + 21, quote_pos - (match_pos + 21))
+                        If downloadFile(items_header.title, aa_url) = False Then aa_url = ""
                     End If
                 End If
 
-                If aa_extension.Equals("") Then
+                If aa_url.Equals("") Then
                     Try
                         ' SelectSingleNode returns Nothing when there is no image/url, so
-                        ' InnerText throws and the catch leaves aa_extension empty.
+                        ' InnerText throws and the catch leaves aa_url empty.
                         node_search = item_node.SelectSingleNode("image/url")
-                        aa_extension = node_search.InnerText
-                        If downloadFile(items_header.title, aa_extension) = False Then aa_extension = ""
+                        aa_url = node_search.InnerText
+                        If downloadFile(items_header.title, aa_url) = False Then aa_url = ""
                     Catch
                     End Try
                 End If
 
-                If aa_extension.Equals("") Then
-                    x2d = (item_node.OuterXml.ToString.IndexOf("itunes:link rel=" & Chr(34) & "image"))
+                If aa_url.Equals("") Then
+                    match_pos = (item_node.OuterXml.ToString.IndexOf("itunes:link rel=" & Chr(34) & "image"))
 
-                    If x2d > -1 Then
+                    If match_pos > -1 Then
 
-                        x2d = item_node.OuterXml.ToString.IndexOf("href=" & Chr(34), x2d)
+                        match_pos = item_node.OuterXml.ToString.IndexOf("href=" & Chr(34), match_pos)
 
-                        If x2d > -1 Then
+                        If match_pos > -1 Then
                             ' 6 is the length of href=" including the quote. The search for it
                             ' starts at the itunes:link match.
-                            rx = item_node.OuterXml.ToString.IndexOf(Chr(34), x2d + 6)
-                            aa_extension = item_node.OuterXml.ToString.Substring(x2d + 6, rx - (x2d + 6))
+                            quote_pos = item_node.OuterXml.ToString.IndexOf(Chr(34), match_pos + 6)
+                            aa_url = item_node.OuterXml.ToString.Substring(match_pos + 6, quote_pos - (match_pos + 6))
 
-                            If downloadFile(items_header.title, aa_extension) = False Then aa_extension = ""
+                            If downloadFile(items_header.title, aa_url) = False Then aa_url = ""
                         End If
                     End If
                 End If
 
-                If aa_extension.Equals("") = False Then
+                If aa_url.Equals("") = False Then
 
                     ' lock_aa_gif keeps other users of small_aa.gif out while it is deleted and
                     ' rewritten as a 50 by 50 GIF.
@@ -587,15 +587,15 @@ Partial Public Class Form1
                         ' Bitmap given a path opens it natively, and under Mono a backslash path
                         ' is not found there.
                         aa_in = New FileStream(path_netcasts & items_header.title & "\big_aa.img", FileMode.Open, FileAccess.Read)
-                        Dim Morgue As New Bitmap(aa_in)
-                        Dim Morgue1 As Image = Morgue.GetThumbnailImage(50, 50, Nothing, Nothing)
+                        Dim art_bitmap As New Bitmap(aa_in)
+                        Dim art_thumb As Image = art_bitmap.GetThumbnailImage(50, 50, Nothing, Nothing)
                         ' Disposing the Bitmap releases its hold on big_aa.img before the file is
                         ' opened again for the picture box.
-                        Morgue.Dispose()
+                        art_bitmap.Dispose()
                         aa_in.Close()
 
                         Dim gif_out As New FileStream(path_netcasts & items_header.title & "\small_aa.gif", FileMode.Create)
-                        Morgue1.Save(gif_out, ImageFormat.Gif)
+                        art_thumb.Save(gif_out, ImageFormat.Gif)
                         gif_out.Close()
 
                     Catch ex As Exception
@@ -627,7 +627,7 @@ Partial Public Class Form1
 
                 Application.DoEvents()
 
-                ScanNode = pageDoc.SelectNodes("rss/channel/item")
+                item_nodes = pageDoc.SelectNodes("rss/channel/item")
 
                 cast_date = FixDate(items_header.last_cast_date)
 
@@ -635,7 +635,7 @@ Partial Public Class Form1
                 temp_date = Now
                 temp_date = temp_date.AddYears(1)
 
-                For Each item_node In ScanNode
+                For Each item_node In item_nodes
 
 
                     ' Every item needs a title, an enclosure with url and length, and a pubDate. A
@@ -680,11 +680,11 @@ Partial Public Class Form1
                 Next
 
                 lstream.Close()
-                li_response_stream.Close()
+                web_response.Close()
 
             Catch ex As Exception
 
-                If li_response_stream IsNot Nothing Then li_response_stream.Close()
+                If web_response IsNot Nothing Then web_response.Close()
 
                 Do While lock_list = True
                     sleep_do(100)
@@ -949,9 +949,9 @@ find_ledger_item:
                         wreq.Proxy = CType(prxy, IWebProxy)
                     End If
 
-                    li_response_stream = wreq.GetResponse()
+                    web_response = wreq.GetResponse()
 
-                    lstream = li_response_stream.GetResponseStream
+                    lstream = web_response.GetResponseStream
 
 
                     ' CreateNew fails rather than overwrite. Any failure during the download lands
@@ -995,7 +995,7 @@ find_ledger_item:
                         If cancel_scan >= 30 Then
                             Application.DoEvents()
                             lstream.Close()
-                            li_response_stream.Close()
+                            web_response.Close()
                             If Not pstream_out Is Nothing Then
                                 pstream_out.Close()
                             End If
@@ -1021,14 +1021,14 @@ find_ledger_item:
                     Application.DoEvents()
 
                     lstream.Close()
-                    li_response_stream.Close()
+                    web_response.Close()
                     pstream_out.Close()
 
                 Catch ex As Exception
                     Application.DoEvents()
                     Try
                         lstream.Close()
-                        li_response_stream.Close()
+                        web_response.Close()
                         If Not pstream_out Is Nothing Then
                             pstream_out.Close()
                         End If

@@ -24,7 +24,7 @@ Partial Public Class Form1
         Dim get_cover_art As Boolean
         Dim header_title_list As ArrayList
         Dim items_header_out_list As ArrayList
-        Dim items_items_out_list As ArrayList
+        Dim candidate_list As ArrayList
         Dim web_response As System.Net.WebResponse = Nothing
         Dim feed_request As System.Net.WebRequest
         Dim bytebuffer(20480) As Byte
@@ -37,8 +37,8 @@ Partial Public Class Form1
         Dim items_items_out As Netcast_items
         Dim check_items As Netcast_items
 
-        Dim item_index_out_list As ArrayList
-        Dim item_title_out_list As String
+        Dim archive_list As ArrayList
+        Dim check_file_name As String
         Dim text_item As String
         Dim temp_url_items As String = ""
 
@@ -47,7 +47,7 @@ Partial Public Class Form1
         Dim saved_headers As ArrayList
         Dim active_list As ArrayList
         Dim new_items As ArrayList
-        Dim repair_out As ArrayList
+        Dim own_archive As ArrayList
         Dim aa_url As String
         Dim file_extn As String
         Dim match_pos As Integer
@@ -76,22 +76,22 @@ Partial Public Class Form1
 
         Dim attr As XmlAttribute
         Dim item_nodes As XmlNodeList
-        Dim ledger_ok As Boolean
+        Dim episode_found As Boolean
         Dim ledger_flag As Boolean
-        Dim sync_flag As Boolean
+        Dim name_clash As Boolean
         Dim find_netcast_flag As Integer
         Dim max_group_programmes As Integer
 
         remove_indexes = New ArrayList
         header_title_list = New ArrayList
         items_header_out_list = New ArrayList
-        items_items_out_list = New ArrayList
+        candidate_list = New ArrayList
         items_archive = New Netcast_archive
         items_archive_out = New Netcast_archive
         items_header = New Netcast_header
         dummy_header = New Netcast_header
         items_items_out = New Netcast_items
-        item_index_out_list = New ArrayList
+        archive_list = New ArrayList
 
         scan_index = 0
         cnt_header = 0
@@ -107,7 +107,7 @@ Partial Public Class Form1
         file_extn = ""
         text_item = ""
         aa_url = ""
-        ledger_ok = False
+        episode_found = False
         total_dur = 0
         owners_num = 0
         size_error = 0
@@ -117,8 +117,8 @@ Partial Public Class Form1
         list_pos = 0
         active_list = New ArrayList()
         new_items = New ArrayList
-        repair_out = New ArrayList()
-        sync_flag = False
+        own_archive = New ArrayList()
+        name_clash = False
 
         If galHeader.Count <= 0 Then Return 0
 
@@ -332,7 +332,7 @@ Partial Public Class Form1
             items_archive.title = dummy_items.title
             items_archive.file_name = dummy_items.file_name
 
-            item_index_out_list.Add(items_archive)
+            archive_list.Add(items_archive)
 
         Next
 
@@ -350,7 +350,7 @@ Partial Public Class Form1
                 items_archive.title = sr_in.ReadLine()
                 items_archive.file_name = sr_in.ReadLine()
 
-                item_index_out_list.Add(items_archive)
+                archive_list.Add(items_archive)
 
             Loop
             sr_in.Close()
@@ -443,13 +443,13 @@ Partial Public Class Form1
 
             header_title_list.Clear()
             items_header_out_list.Clear()
-            items_items_out_list.Clear()
+            candidate_list.Clear()
 
             'Get the XML list
 
             items_items_out.netcast = items_header.title
 
-            ledger_ok = False
+            episode_found = False
             text_item = ""
             items_header.xml_type = "XML TYPE"
 
@@ -723,30 +723,30 @@ Partial Public Class Form1
 
                 If second_date <= first_date Then new_items.Reverse()
 
-                ' sync_flag is raised when two items with different titles end in the same file
+                ' name_clash is raised when two items with different titles end in the same file
                 ' name, or when any name cannot be split. The archive check then matches on title
                 ' alone, since the file name no longer tells episodes apart.
-                sync_flag = False
+                name_clash = False
 
                 For Each items_items_out In new_items
                     check_items = New Netcast_items
                     temp_url_items = ""
-                    item_title_out_list = ""
+                    check_file_name = ""
 
                     Try
 
                         temp_url_items = items_items_out.file_name.Substring(items_items_out.file_name.LastIndexOfAny(CType("/" & Chr(34) & "\", Char())) + 1)
 
                         For Each check_items In new_items
-                            item_title_out_list = check_items.file_name.Substring(check_items.file_name.LastIndexOfAny(CType("/" & Chr(34) & "\", Char())) + 1)
+                            check_file_name = check_items.file_name.Substring(check_items.file_name.LastIndexOfAny(CType("/" & Chr(34) & "\", Char())) + 1)
 
-                            If check_items.title.Equals(items_items_out.title) = False And item_title_out_list.Equals(temp_url_items) = True Then
-                                sync_flag = True
+                            If check_items.title.Equals(items_items_out.title) = False And check_file_name.Equals(temp_url_items) = True Then
+                                name_clash = True
                             End If
                         Next
 
                     Catch ex As Exception
-                        sync_flag = True
+                        name_clash = True
                     End Try
                 Next
 
@@ -764,7 +764,7 @@ Partial Public Class Form1
                         ' The last fetched episode is usually among them and is removed by the
                         ' archive check.
                         If FixDate(items_items_out.pub_date) >= cast_date Then
-                            items_items_out_list.Add(items_items_out)
+                            candidate_list.Add(items_items_out)
                         End If
                     End If
 
@@ -775,19 +775,19 @@ Partial Public Class Form1
 
             'Check that the title in the archive isn't already there
 
-            If items_items_out_list.Count > 0 Then
+            If candidate_list.Count > 0 Then
 
 
-                repair_out.Clear()
+                own_archive.Clear()
 
-                ' repair_out keeps only this netcast's archive entries.
-                For Each items_archive In item_index_out_list
-                    If items_archive.netcast.Equals(items_header.title) = True Then repair_out.Add(items_archive)
+                ' own_archive keeps only this netcast's archive entries.
+                For Each items_archive In archive_list
+                    If items_archive.netcast.Equals(items_header.title) = True Then own_archive.Add(items_archive)
                 Next
 
                 items_archive_out.netcast = items_header.title
 
-                For Each items_items_out In items_items_out_list
+                For Each items_items_out In candidate_list
                     items_archive_out.title = System.Text.RegularExpressions.Regex.Replace(items_items_out.title, "[\n]", "")
                     ' The resulting title keeps only word characters, spaces, dots, @ and hyphens,
                     ' the same cleaning applied before titles are saved, so the comparison lines
@@ -804,46 +804,46 @@ Partial Public Class Form1
                     ' double quote, less-than and vertical bar.
                     items_archive_out.file_name = System.Text.RegularExpressions.Regex.Replace(items_archive_out.file_name, "[\n\x5c\x2f\x3a\x2a\x3f\x22\x3c\x3f\x7c]", "")
 
-                    Dim check_it As Boolean
-                    check_it = False
+                    Dim already_fetched As Boolean
+                    already_fetched = False
 
-                    For Each items_archive In repair_out
-                        If sync_flag = True Then
-                            If items_archive.title.Equals(items_archive_out.title) = True Then check_it = True
+                    For Each items_archive In own_archive
+                        If name_clash = True Then
+                            If items_archive.title.Equals(items_archive_out.title) = True Then already_fetched = True
                         Else
-                            ' Without sync_flag, a match on the title, or an archived file name
+                            ' Without name_clash, a match on the title, or an archived file name
                             ' that contains this base name, counts as already fetched.
                             ' Containment, not equality, is tested.
                             If items_archive.title.Equals(items_archive_out.title) = True Or _
-                            items_archive.file_name.IndexOf(items_archive_out.file_name) > -1 Then check_it = True
+                            items_archive.file_name.IndexOf(items_archive_out.file_name) > -1 Then already_fetched = True
                         End If
                     Next
 
                     ' The list is oldest-first, so the first candidate not in the archive is
                     ' taken. The GoTo leaves items_items_out on it for the code below.
-                    If check_it = False Then
-                        ledger_ok = True
+                    If already_fetched = False Then
+                        episode_found = True
                         ledger_flag = True
-                        GoTo find_ledger_item
+                        GoTo archive_check_done
                     End If
                 Next
             End If
-find_ledger_item:
+archive_check_done:
 
-            If ledger_ok = True Then
+            If episode_found = True Then
 
                 ' owners becomes the number of candidates after the chosen one, which is the count
                 ' of new episodes still waiting. With 5 candidates and the chosen one at index 2,
                 ' 5 - (2 + 1) = 2. It is shown in the header row's column 3.
-                owners_num = items_items_out_list.IndexOf(items_items_out) + 1
-                owners_num = items_items_out_list.Count - owners_num
+                owners_num = candidate_list.IndexOf(items_items_out) + 1
+                owners_num = candidate_list.Count - owners_num
 
                 items_header.owners = owners_num.ToString
             Else
                 items_header.owners = "0"
             End If
 
-            If ledger_ok = True Then
+            If episode_found = True Then
 
 
                 ' The enclosure length becomes the expected size. Duration is cleared and later
@@ -1154,7 +1154,7 @@ find_ledger_item:
 
         End If
 
-        If ledger_ok = True Then
+        If episode_found = True Then
 
             find_netcast_flag = 0
             max_group_programmes = 0
@@ -1185,7 +1185,7 @@ find_ledger_item:
         ' is set to 01/01/1999. That date is older than any real scan, so the next pass picks this
         ' feed again and is not stopped by the row-icon check. Otherwise the date becomes Now.
         ' Without GROUP the limit is 0, so the date is always Now.
-        If ledger_ok = True And find_netcast_flag < max_group_programmes Then
+        If episode_found = True And find_netcast_flag < max_group_programmes Then
             items_header.last_scan_date = "01/01/1999"
         Else
             items_header.last_scan_date = CStr(Now)

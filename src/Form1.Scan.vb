@@ -62,8 +62,8 @@ Partial Public Class Form1
         Dim sw1 As StreamWriter
         Dim temp_date As Date
         Dim cast_date As Date
-        Dim content_length As Long
-        Dim total_dur As Long
+        Dim received_bytes As Long
+        Dim expected_size As Long
         Dim queue_dur As Long
         Dim temp_scan_date As Date
         Dim quote_pos As Integer
@@ -79,7 +79,7 @@ Partial Public Class Form1
         Dim episode_found As Boolean
         Dim ledger_flag As Boolean
         Dim name_clash As Boolean
-        Dim find_netcast_flag As Integer
+        Dim trailing_count As Integer
         Dim max_group_programmes As Integer
 
         remove_indexes = New ArrayList
@@ -96,9 +96,9 @@ Partial Public Class Form1
         scan_index = 0
         cnt_header = 0
         queue_dur = 0
-        content_length = 0
+        received_bytes = 0
         max_group_programmes = 0
-        find_netcast_flag = -1
+        trailing_count = -1
         ledger_flag = False
         bytebuffer_length = 0
         get_cover_art = False
@@ -108,7 +108,7 @@ Partial Public Class Form1
         text_item = ""
         aa_url = ""
         episode_found = False
-        total_dur = 0
+        expected_size = 0
         owners_num = 0
         size_error = 0
         item_pending = False
@@ -848,7 +848,7 @@ archive_check_done:
 
                 ' The enclosure length becomes the expected size. Duration is cleared and later
                 ' filled from the downloaded file, or set to "0".
-                total_dur = Int64.Parse(items_items_out.duration)
+                expected_size = Int64.Parse(items_items_out.duration)
                 items_items_out.duration = ""
 
                 ' The full URL is kept for the request before file_name is cut to its last
@@ -958,7 +958,7 @@ archive_check_done:
                     ' in the catch, which deletes the partial file.
                     pstream_out = New FileStream(path_netcasts & items_header.title & "\" & items_items_out.file_name, FileMode.CreateNew, FileAccess.Write)
 
-                    content_length = 0
+                    received_bytes = 0
                     bytebuffer.Initialize()
 
                     progPanel.Visible = True
@@ -968,24 +968,24 @@ archive_check_done:
                         bytebuffer_length = lstream.Read(bytebuffer, 0, 20480)
                         If bytebuffer_length > 0 Then pstream_out.Write(bytebuffer, 0, bytebuffer_length)
 
-                        content_length = content_length + bytebuffer_length
+                        received_bytes = received_bytes + bytebuffer_length
 
-                        ' Raising total_dur when more bytes arrive than the enclosure declared
+                        ' Raising expected_size when more bytes arrive than the enclosure declared
                         ' keeps the ratio at or below 1, so the progress value never exceeds 100.
-                        ' total_dur is at least 1000, because smaller lengths were replaced by
+                        ' expected_size is at least 1000, because smaller lengths were replaced by
                         ' 3,000,000, so the division never meets zero.
-                        If content_length > total_dur Then total_dur = content_length
+                        If received_bytes > expected_size Then expected_size = received_bytes
 
                         ' A full ratio shows as 99, so 100 appears only once the stream reports
                         ' its end. For example, 1,500,000 of 3,000,000 bytes shows 50.
-                        If CDbl(content_length / total_dur) * 100 = 100 Then
+                        If CDbl(received_bytes / expected_size) * 100 = 100 Then
                             ProgressBar1.Value = 99
                         Else
-                            ProgressBar1.Value = CInt(CDbl(content_length / total_dur) * 100)
+                            ProgressBar1.Value = CInt(CDbl(received_bytes / expected_size) * 100)
                         End If
 
                         ' Bytes are divided by 1,000,000, so 2,500,000 shows as "2.500 mb".
-                        lblProgress.Text = " Received: " & Format(content_length / 1000000, "##0.000") & " mb"
+                        lblProgress.Text = " Received: " & Format(received_bytes / 1000000, "##0.000") & " mb"
 
                         Application.DoEvents()
 
@@ -1048,7 +1048,7 @@ archive_check_done:
                 ' size. An expected 3,000,000 with 2,999,400 received gives 1.
                 If File.Exists(path_netcasts & items_header.title & "\" & items_items_out.file_name) Then
                     FileLen(path_netcasts & items_header.title & "\" & items_items_out.file_name).ToString()
-                    If total_dur - 500 > FileLen(path_netcasts & items_header.title & "\" & items_items_out.file_name) Then
+                    If expected_size - 500 > FileLen(path_netcasts & items_header.title & "\" & items_items_out.file_name) Then
                         size_error = 1
                     End If
                 End If
@@ -1156,7 +1156,7 @@ archive_check_done:
 
         If episode_found = True Then
 
-            find_netcast_flag = 0
+            trailing_count = 0
             max_group_programmes = 0
 
             If items_header.activity_type.IndexOf("GROUP") <> -1 Then
@@ -1164,15 +1164,15 @@ archive_check_done:
                 ' 3 and a non-numeric pair gives 0.
                 max_group_programmes = CInt(Val(items_header.activity_type.Substring(items_header.activity_type.IndexOf("GROUP") + 5, 2)))
 
-                find_netcast_flag = 0
+                trailing_count = 0
                 ' Only the run of this netcast's items at the end of active_list is counted,
                 ' because any other netcast's item resets the count. A list ending A, B, B, B with
                 ' header B gives 3.
                 For Each dummy_items In active_list
                     If dummy_items.netcast.Equals(items_header.title) Then
-                        find_netcast_flag = find_netcast_flag + 1
+                        trailing_count = trailing_count + 1
                     Else
-                        find_netcast_flag = 0
+                        trailing_count = 0
                     End If
                 Next
 
@@ -1185,7 +1185,7 @@ archive_check_done:
         ' is set to 01/01/1999. That date is older than any real scan, so the next pass picks this
         ' feed again and is not stopped by the row-icon check. Otherwise the date becomes Now.
         ' Without GROUP the limit is 0, so the date is always Now.
-        If episode_found = True And find_netcast_flag < max_group_programmes Then
+        If episode_found = True And trailing_count < max_group_programmes Then
             items_header.last_scan_date = "01/01/1999"
         Else
             items_header.last_scan_date = CStr(Now)

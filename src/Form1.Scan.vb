@@ -474,7 +474,7 @@ Partial Public Class Form1
                     Dim prxy As WebProxy
                     prxy = New WebProxy(proxy_addr & ":" & proxy_port, True)
                     prxy.Credentials = New NetworkCredential(proxy_uid, proxy_pwd)
-                    feed_request.Proxy = CType(prxy, IWebProxy)
+                    feed_request.Proxy = prxy
                 End If
 
                 web_response = feed_request.GetResponse()
@@ -946,7 +946,7 @@ archive_check_done:
                         Dim prxy As WebProxy
                         prxy = New WebProxy(proxy_addr & ":" & proxy_port, True)
                         prxy.Credentials = New NetworkCredential(proxy_uid, proxy_pwd)
-                        wreq.Proxy = CType(prxy, IWebProxy)
+                        wreq.Proxy = prxy
                     End If
 
                     web_response = wreq.GetResponse()
@@ -978,10 +978,10 @@ archive_check_done:
 
                         ' A full ratio shows as 99, so 100 appears only once the stream reports
                         ' its end. For example, 1,500,000 of 3,000,000 bytes shows 50.
-                        If CDbl(received_bytes / expected_size) * 100 = 100 Then
+                        If (received_bytes / expected_size) * 100 = 100 Then
                             ProgressBar1.Value = 99
                         Else
-                            ProgressBar1.Value = CInt(CDbl(received_bytes / expected_size) * 100)
+                            ProgressBar1.Value = CInt((received_bytes / expected_size) * 100)
                         End If
 
                         ' Bytes are divided by 1,000,000, so 2,500,000 shows as "2.500 mb".

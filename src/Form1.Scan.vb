@@ -525,19 +525,19 @@ Partial Public Class Form1
                 ' length of itunes:image href=" including the quote, so the URL runs from
                 ' match_pos + 19 up to the next quote. The search is over the raw channel XML, so
                 ' only this exact attribute spelling and spacing match.
-                match_pos = (item_node.OuterXml.ToString.IndexOf("itunes:image href=" & Chr(34)))
+                match_pos = (item_node.OuterXml.IndexOf("itunes:image href=" & Chr(34)))
                 If match_pos > -1 Then
-                    quote_pos = item_node.OuterXml.ToString.IndexOf(Chr(34), match_pos + 19)
-                    aa_url = item_node.OuterXml.ToString.Substring(match_pos + 19, quote_pos - (match_pos + 19))
+                    quote_pos = item_node.OuterXml.IndexOf(Chr(34), match_pos + 19)
+                    aa_url = item_node.OuterXml.Substring(match_pos + 19, quote_pos - (match_pos + 19))
                     If downloadFile(items_header.title, aa_url) = False Then aa_url = ""
                 End If
 
                 If aa_url.Equals("") Then
-                    match_pos = (item_node.OuterXml.ToString.IndexOf("media:thumbnail url=" & Chr(34)))
+                    match_pos = (item_node.OuterXml.IndexOf("media:thumbnail url=" & Chr(34)))
                     If match_pos > -1 Then
                         ' 21 is the length of media:thumbnail url=" including the quote.
-                        quote_pos = item_node.OuterXml.ToString.IndexOf(Chr(34), match_pos + 21)
-                        aa_url = item_node.OuterXml.ToString.Substring(match_pos + 21, quote_pos - (match_pos + 21))
+                        quote_pos = item_node.OuterXml.IndexOf(Chr(34), match_pos + 21)
+                        aa_url = item_node.OuterXml.Substring(match_pos + 21, quote_pos - (match_pos + 21))
                         If downloadFile(items_header.title, aa_url) = False Then aa_url = ""
                     End If
                 End If
@@ -554,17 +554,17 @@ Partial Public Class Form1
                 End If
 
                 If aa_url.Equals("") Then
-                    match_pos = (item_node.OuterXml.ToString.IndexOf("itunes:link rel=" & Chr(34) & "image"))
+                    match_pos = (item_node.OuterXml.IndexOf("itunes:link rel=" & Chr(34) & "image"))
 
                     If match_pos > -1 Then
 
-                        match_pos = item_node.OuterXml.ToString.IndexOf("href=" & Chr(34), match_pos)
+                        match_pos = item_node.OuterXml.IndexOf("href=" & Chr(34), match_pos)
 
                         If match_pos > -1 Then
                             ' 6 is the length of href=" including the quote. The search for it
                             ' starts at the itunes:link match.
-                            quote_pos = item_node.OuterXml.ToString.IndexOf(Chr(34), match_pos + 6)
-                            aa_url = item_node.OuterXml.ToString.Substring(match_pos + 6, quote_pos - (match_pos + 6))
+                            quote_pos = item_node.OuterXml.IndexOf(Chr(34), match_pos + 6)
+                            aa_url = item_node.OuterXml.Substring(match_pos + 6, quote_pos - (match_pos + 6))
 
                             If downloadFile(items_header.title, aa_url) = False Then aa_url = ""
                         End If

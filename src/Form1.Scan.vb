@@ -19,14 +19,14 @@ Partial Public Class Form1
     Function get_netcasts() As Integer
 
         Dim aa_image As Image
-        Dim b1 As Boolean
-        Dim dir_id As ArrayList
+        Dim item_pending As Boolean
+        Dim remove_indexes As ArrayList
         Dim get_cover_art As Boolean
         Dim header_title_list As ArrayList
         Dim items_header_out_list As ArrayList
-        Dim items_items_out_list As ArrayList
-        Dim li_response_stream As System.Net.WebResponse = Nothing
-        Dim li_web_request As System.Net.WebRequest
+        Dim candidate_list As ArrayList
+        Dim web_response As System.Net.WebResponse = Nothing
+        Dim feed_request As System.Net.WebRequest
         Dim bytebuffer(20480) As Byte
         Dim bytebuffer_length As Integer
 
@@ -37,20 +37,20 @@ Partial Public Class Form1
         Dim items_items_out As Netcast_items
         Dim check_items As Netcast_items
 
-        Dim item_index_out_list As ArrayList
-        Dim item_title_out_list As String
+        Dim archive_list As ArrayList
+        Dim check_file_name As String
         Dim text_item As String
         Dim temp_url_items As String = ""
 
         Dim dummy_items As Netcast_items
-        Dim dummy_active_list As ArrayList
+        Dim headers_copy As ArrayList
         Dim saved_headers As ArrayList
         Dim active_list As ArrayList
         Dim new_items As ArrayList
-        Dim repair_out As ArrayList
-        Dim aa_extension As String
+        Dim own_archive As ArrayList
+        Dim aa_url As String
         Dim file_extn As String
-        Dim x2d As Integer
+        Dim match_pos As Integer
         Dim item_node As XmlNode
         Dim node_search As XmlNode
         Dim attr_list As XmlAttributeCollection
@@ -62,12 +62,12 @@ Partial Public Class Form1
         Dim sw1 As StreamWriter
         Dim temp_date As Date
         Dim cast_date As Date
-        Dim content_length As Long
-        Dim total_dur As Long
+        Dim received_bytes As Long
+        Dim expected_size As Long
         Dim queue_dur As Long
         Dim temp_scan_date As Date
-        Dim rx As Integer
-        Dim temp_dir_total As Integer
+        Dim quote_pos As Integer
+        Dim header_index As Integer
         Dim scan_index As Integer
         Dim cnt_header As Integer
         Dim list_pos As Integer
@@ -75,50 +75,50 @@ Partial Public Class Form1
         Dim size_error As Integer
 
         Dim attr As XmlAttribute
-        Dim ScanNode As XmlNodeList
-        Dim ledger_ok As Boolean
+        Dim item_nodes As XmlNodeList
+        Dim episode_found As Boolean
         Dim ledger_flag As Boolean
-        Dim sync_flag As Boolean
-        Dim find_netcast_flag As Integer
+        Dim name_clash As Boolean
+        Dim trailing_count As Integer
         Dim max_group_programmes As Integer
 
-        dir_id = New ArrayList
+        remove_indexes = New ArrayList
         header_title_list = New ArrayList
         items_header_out_list = New ArrayList
-        items_items_out_list = New ArrayList
+        candidate_list = New ArrayList
         items_archive = New Netcast_archive
         items_archive_out = New Netcast_archive
         items_header = New Netcast_header
         dummy_header = New Netcast_header
         items_items_out = New Netcast_items
-        item_index_out_list = New ArrayList
+        archive_list = New ArrayList
 
         scan_index = 0
         cnt_header = 0
         queue_dur = 0
-        content_length = 0
+        received_bytes = 0
         max_group_programmes = 0
-        find_netcast_flag = -1
+        trailing_count = -1
         ledger_flag = False
         bytebuffer_length = 0
         get_cover_art = False
-        dummy_active_list = New ArrayList
+        headers_copy = New ArrayList
         dummy_items = New Netcast_items
         file_extn = ""
         text_item = ""
-        aa_extension = ""
-        ledger_ok = False
-        total_dur = 0
+        aa_url = ""
+        episode_found = False
+        expected_size = 0
         owners_num = 0
         size_error = 0
-        b1 = False
-        x2d = 0
-        rx = 0
+        item_pending = False
+        match_pos = 0
+        quote_pos = 0
         list_pos = 0
         active_list = New ArrayList()
         new_items = New ArrayList
-        repair_out = New ArrayList()
-        sync_flag = False
+        own_archive = New ArrayList()
+        name_clash = False
 
         If galHeader.Count <= 0 Then Return 0
 
@@ -159,7 +159,7 @@ Partial Public Class Form1
 
         'Set up the search array
 
-        temp_dir_total = 0
+        header_index = 0
 
         For Each items_header In galHeader
 
@@ -172,45 +172,45 @@ Partial Public Class Form1
                 For Each dummy_items In active_list
                     If ((dummy_items.netcast.Equals(items_header.title) And (dummy_items.status.IndexOf("#SP") = -1)) And (dummy_items.status.IndexOf("#SF") <= -1)) Then
 
-                        b1 = True
+                        item_pending = True
 
                         Exit For
 
                     End If
                 Next
 
-                If b1 = False Then dir_id.Add(temp_dir_total)
+                If item_pending = False Then remove_indexes.Add(header_index)
 
             End If
 
-            b1 = False
+            item_pending = False
 
-            temp_dir_total = temp_dir_total + 1
+            header_index = header_index + 1
         Next
 
         'Set up the new netcast header list
 
-        If (dir_id.Count > 0) Then
+        If (remove_indexes.Count > 0) Then
 
             ' The headers are copied first because galHeader is cleared and rebuilt on each
-            ' removal below. The indexes in dir_id refer to this copy.
-            dummy_active_list.Clear()
+            ' removal below. The indexes in remove_indexes refer to this copy.
+            headers_copy.Clear()
 
             For Each items_header In galHeader
-                dummy_active_list.Add(items_header)
+                headers_copy.Add(items_header)
             Next
 
-            For Each temp_dir_total In dir_id
+            For Each header_index In remove_indexes
 
-                items_header = CType(dummy_active_list(temp_dir_total), Netcast_header)
+                items_header = CType(headers_copy(header_index), Netcast_header)
 
                 Try
-                    Dim dup_array() As String
+                    Dim folder_files() As String
                     ' Files are deleted first because Directory.Delete without recursion fails on
                     ' a non-empty folder. Failures in either step are ignored.
-                    dup_array = Directory.GetFiles(path_netcasts & items_header.title)
-                    For Each dup_string As String In dup_array
-                        File.Delete(dup_string)
+                    folder_files = Directory.GetFiles(path_netcasts & items_header.title)
+                    For Each folder_file As String In folder_files
+                        File.Delete(folder_file)
                     Next
                 Catch
                 End Try
@@ -290,7 +290,7 @@ Partial Public Class Form1
 
                     sw1.Close()
 
-                Catch sex1 As Exception
+                Catch ex As Exception
 
                     MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)
 
@@ -302,7 +302,7 @@ Partial Public Class Form1
 
             Next
 
-            dummy_active_list.Clear()
+            headers_copy.Clear()
 
         End If
 
@@ -332,7 +332,7 @@ Partial Public Class Form1
             items_archive.title = dummy_items.title
             items_archive.file_name = dummy_items.file_name
 
-            item_index_out_list.Add(items_archive)
+            archive_list.Add(items_archive)
 
         Next
 
@@ -350,7 +350,7 @@ Partial Public Class Form1
                 items_archive.title = sr_in.ReadLine()
                 items_archive.file_name = sr_in.ReadLine()
 
-                item_index_out_list.Add(items_archive)
+                archive_list.Add(items_archive)
 
             Loop
             sr_in.Close()
@@ -403,9 +403,9 @@ Partial Public Class Form1
             loop_complete_flag = True
             lock_list = False
 
-            Dim fake_array As New ArrayList
+            Dim empty_list As New ArrayList
             If conn_ok = False Then
-                dispList("FULL", fake_array)
+                dispList("FULL", empty_list)
                 Application.DoEvents()
             End If
 
@@ -443,13 +443,13 @@ Partial Public Class Form1
 
             header_title_list.Clear()
             items_header_out_list.Clear()
-            items_items_out_list.Clear()
+            candidate_list.Clear()
 
             'Get the XML list
 
             items_items_out.netcast = items_header.title
 
-            ledger_ok = False
+            episode_found = False
             text_item = ""
             items_header.xml_type = "XML TYPE"
 
@@ -466,7 +466,7 @@ Partial Public Class Form1
             Application.DoEvents()
 
             Try
-                li_web_request = System.Net.WebRequest.Create(items_header.netcast_url)
+                feed_request = System.Net.WebRequest.Create(items_header.netcast_url)
 
                 ' The proxy is used unless proxy_port holds the literal "No Proxy". The True
                 ' argument bypasses the proxy for local addresses.
@@ -474,11 +474,11 @@ Partial Public Class Form1
                     Dim prxy As WebProxy
                     prxy = New WebProxy(proxy_addr & ":" & proxy_port, True)
                     prxy.Credentials = New NetworkCredential(proxy_uid, proxy_pwd)
-                    li_web_request.Proxy = CType(prxy, IWebProxy)
+                    feed_request.Proxy = prxy
                 End If
 
-                li_response_stream = li_web_request.GetResponse()
-                lstream = li_response_stream.GetResponseStream
+                web_response = feed_request.GetResponse()
+                lstream = web_response.GetResponseStream
 
                 Dim pageDoc As XmlDocument
                 pageDoc = New XmlDocument()
@@ -493,9 +493,9 @@ Partial Public Class Form1
                 ' below then throws into the outer catch, which marks the connection as failed.
                 item_node = pageDoc.SelectSingleNode("rss/channel")
 
-                aa_extension = ""
-                x2d = 0
-                rx = 0
+                aa_url = ""
+                match_pos = 0
+                quote_pos = 0
 
                 Do While lock_list = True
                     sleep_do(100)
@@ -522,56 +522,56 @@ Partial Public Class Form1
 
                 ' Cover art is tried in this order: itunes:image, media:thumbnail, image/url, then
                 ' itunes:link rel="image". The first that downloadFile accepts wins. 19 is the
-                ' length of itunes:image href=" including the quote, so the URL runs from x2d + 19
-                ' up to the next quote. The search is over the raw channel XML, so only this exact
-                ' attribute spelling and spacing match.
-                x2d = (item_node.OuterXml.ToString.IndexOf("itunes:image href=" & Chr(34)))
-                If x2d > -1 Then
-                    rx = item_node.OuterXml.ToString.IndexOf(Chr(34), x2d + 19)
-                    aa_extension = item_node.OuterXml.ToString.Substring(x2d + 19, rx - (x2d + 19))
-                    If downloadFile(items_header.title, aa_extension) = False Then aa_extension = ""
+                ' length of itunes:image href=" including the quote, so the URL runs from
+                ' match_pos + 19 up to the next quote. The search is over the raw channel XML, so
+                ' only this exact attribute spelling and spacing match.
+                match_pos = (item_node.OuterXml.IndexOf("itunes:image href=" & Chr(34)))
+                If match_pos > -1 Then
+                    quote_pos = item_node.OuterXml.IndexOf(Chr(34), match_pos + 19)
+                    aa_url = item_node.OuterXml.Substring(match_pos + 19, quote_pos - (match_pos + 19))
+                    If downloadFile(items_header.title, aa_url) = False Then aa_url = ""
                 End If
 
-                If aa_extension.Equals("") Then
-                    x2d = (item_node.OuterXml.ToString.IndexOf("media:thumbnail url=" & Chr(34)))
-                    If x2d > -1 Then
+                If aa_url.Equals("") Then
+                    match_pos = (item_node.OuterXml.IndexOf("media:thumbnail url=" & Chr(34)))
+                    If match_pos > -1 Then
                         ' 21 is the length of media:thumbnail url=" including the quote.
-                        rx = item_node.OuterXml.ToString.IndexOf(Chr(34), x2d + 21)
-                        aa_extension = item_node.OuterXml.ToString.Substring(x2d + 21, rx - (x2d + 21))
-                        If downloadFile(items_header.title, aa_extension) = False Then aa_extension = ""
+                        quote_pos = item_node.OuterXml.IndexOf(Chr(34), match_pos + 21)
+                        aa_url = item_node.OuterXml.Substring(match_pos + 21, quote_pos - (match_pos + 21))
+                        If downloadFile(items_header.title, aa_url) = False Then aa_url = ""
                     End If
                 End If
 
-                If aa_extension.Equals("") Then
+                If aa_url.Equals("") Then
                     Try
                         ' SelectSingleNode returns Nothing when there is no image/url, so
-                        ' InnerText throws and the catch leaves aa_extension empty.
+                        ' InnerText throws and the catch leaves aa_url empty.
                         node_search = item_node.SelectSingleNode("image/url")
-                        aa_extension = node_search.InnerText
-                        If downloadFile(items_header.title, aa_extension) = False Then aa_extension = ""
+                        aa_url = node_search.InnerText
+                        If downloadFile(items_header.title, aa_url) = False Then aa_url = ""
                     Catch
                     End Try
                 End If
 
-                If aa_extension.Equals("") Then
-                    x2d = (item_node.OuterXml.ToString.IndexOf("itunes:link rel=" & Chr(34) & "image"))
+                If aa_url.Equals("") Then
+                    match_pos = (item_node.OuterXml.IndexOf("itunes:link rel=" & Chr(34) & "image"))
 
-                    If x2d > -1 Then
+                    If match_pos > -1 Then
 
-                        x2d = item_node.OuterXml.ToString.IndexOf("href=" & Chr(34), x2d)
+                        match_pos = item_node.OuterXml.IndexOf("href=" & Chr(34), match_pos)
 
-                        If x2d > -1 Then
+                        If match_pos > -1 Then
                             ' 6 is the length of href=" including the quote. The search for it
                             ' starts at the itunes:link match.
-                            rx = item_node.OuterXml.ToString.IndexOf(Chr(34), x2d + 6)
-                            aa_extension = item_node.OuterXml.ToString.Substring(x2d + 6, rx - (x2d + 6))
+                            quote_pos = item_node.OuterXml.IndexOf(Chr(34), match_pos + 6)
+                            aa_url = item_node.OuterXml.Substring(match_pos + 6, quote_pos - (match_pos + 6))
 
-                            If downloadFile(items_header.title, aa_extension) = False Then aa_extension = ""
+                            If downloadFile(items_header.title, aa_url) = False Then aa_url = ""
                         End If
                     End If
                 End If
 
-                If aa_extension.Equals("") = False Then
+                If aa_url.Equals("") = False Then
 
                     ' lock_aa_gif keeps other users of small_aa.gif out while it is deleted and
                     ' rewritten as a 50 by 50 GIF.
@@ -587,15 +587,15 @@ Partial Public Class Form1
                         ' Bitmap given a path opens it natively, and under Mono a backslash path
                         ' is not found there.
                         aa_in = New FileStream(path_netcasts & items_header.title & "\big_aa.img", FileMode.Open, FileAccess.Read)
-                        Dim Morgue As New Bitmap(aa_in)
-                        Dim Morgue1 As Image = Morgue.GetThumbnailImage(50, 50, Nothing, Nothing)
+                        Dim art_bitmap As New Bitmap(aa_in)
+                        Dim art_thumb As Image = art_bitmap.GetThumbnailImage(50, 50, Nothing, Nothing)
                         ' Disposing the Bitmap releases its hold on big_aa.img before the file is
                         ' opened again for the picture box.
-                        Morgue.Dispose()
+                        art_bitmap.Dispose()
                         aa_in.Close()
 
                         Dim gif_out As New FileStream(path_netcasts & items_header.title & "\small_aa.gif", FileMode.Create)
-                        Morgue1.Save(gif_out, ImageFormat.Gif)
+                        art_thumb.Save(gif_out, ImageFormat.Gif)
                         gif_out.Close()
 
                     Catch ex As Exception
@@ -627,7 +627,7 @@ Partial Public Class Form1
 
                 Application.DoEvents()
 
-                ScanNode = pageDoc.SelectNodes("rss/channel/item")
+                item_nodes = pageDoc.SelectNodes("rss/channel/item")
 
                 cast_date = FixDate(items_header.last_cast_date)
 
@@ -635,7 +635,7 @@ Partial Public Class Form1
                 temp_date = Now
                 temp_date = temp_date.AddYears(1)
 
-                For Each item_node In ScanNode
+                For Each item_node In item_nodes
 
 
                     ' Every item needs a title, an enclosure with url and length, and a pubDate. A
@@ -680,11 +680,11 @@ Partial Public Class Form1
                 Next
 
                 lstream.Close()
-                li_response_stream.Close()
+                web_response.Close()
 
             Catch ex As Exception
 
-                If li_response_stream IsNot Nothing Then li_response_stream.Close()
+                If web_response IsNot Nothing Then web_response.Close()
 
                 Do While lock_list = True
                     sleep_do(100)
@@ -723,30 +723,30 @@ Partial Public Class Form1
 
                 If second_date <= first_date Then new_items.Reverse()
 
-                ' sync_flag is raised when two items with different titles end in the same file
+                ' name_clash is raised when two items with different titles end in the same file
                 ' name, or when any name cannot be split. The archive check then matches on title
                 ' alone, since the file name no longer tells episodes apart.
-                sync_flag = False
+                name_clash = False
 
                 For Each items_items_out In new_items
                     check_items = New Netcast_items
                     temp_url_items = ""
-                    item_title_out_list = ""
+                    check_file_name = ""
 
                     Try
 
                         temp_url_items = items_items_out.file_name.Substring(items_items_out.file_name.LastIndexOfAny(CType("/" & Chr(34) & "\", Char())) + 1)
 
                         For Each check_items In new_items
-                            item_title_out_list = check_items.file_name.Substring(check_items.file_name.LastIndexOfAny(CType("/" & Chr(34) & "\", Char())) + 1)
+                            check_file_name = check_items.file_name.Substring(check_items.file_name.LastIndexOfAny(CType("/" & Chr(34) & "\", Char())) + 1)
 
-                            If check_items.title.Equals(items_items_out.title) = False And item_title_out_list.Equals(temp_url_items) = True Then
-                                sync_flag = True
+                            If check_items.title.Equals(items_items_out.title) = False And check_file_name.Equals(temp_url_items) = True Then
+                                name_clash = True
                             End If
                         Next
 
                     Catch ex As Exception
-                        sync_flag = True
+                        name_clash = True
                     End Try
                 Next
 
@@ -764,7 +764,7 @@ Partial Public Class Form1
                         ' The last fetched episode is usually among them and is removed by the
                         ' archive check.
                         If FixDate(items_items_out.pub_date) >= cast_date Then
-                            items_items_out_list.Add(items_items_out)
+                            candidate_list.Add(items_items_out)
                         End If
                     End If
 
@@ -775,19 +775,19 @@ Partial Public Class Form1
 
             'Check that the title in the archive isn't already there
 
-            If items_items_out_list.Count > 0 Then
+            If candidate_list.Count > 0 Then
 
 
-                repair_out.Clear()
+                own_archive.Clear()
 
-                ' repair_out keeps only this netcast's archive entries.
-                For Each items_archive In item_index_out_list
-                    If items_archive.netcast.Equals(items_header.title) = True Then repair_out.Add(items_archive)
+                ' own_archive keeps only this netcast's archive entries.
+                For Each items_archive In archive_list
+                    If items_archive.netcast.Equals(items_header.title) = True Then own_archive.Add(items_archive)
                 Next
 
                 items_archive_out.netcast = items_header.title
 
-                For Each items_items_out In items_items_out_list
+                For Each items_items_out In candidate_list
                     items_archive_out.title = System.Text.RegularExpressions.Regex.Replace(items_items_out.title, "[\n]", "")
                     ' The resulting title keeps only word characters, spaces, dots, @ and hyphens,
                     ' the same cleaning applied before titles are saved, so the comparison lines
@@ -804,51 +804,51 @@ Partial Public Class Form1
                     ' double quote, less-than and vertical bar.
                     items_archive_out.file_name = System.Text.RegularExpressions.Regex.Replace(items_archive_out.file_name, "[\n\x5c\x2f\x3a\x2a\x3f\x22\x3c\x3f\x7c]", "")
 
-                    Dim check_it As Boolean
-                    check_it = False
+                    Dim already_fetched As Boolean
+                    already_fetched = False
 
-                    For Each items_archive In repair_out
-                        If sync_flag = True Then
-                            If items_archive.title.Equals(items_archive_out.title) = True Then check_it = True
+                    For Each items_archive In own_archive
+                        If name_clash = True Then
+                            If items_archive.title.Equals(items_archive_out.title) = True Then already_fetched = True
                         Else
-                            ' Without sync_flag, a match on the title, or an archived file name
+                            ' Without name_clash, a match on the title, or an archived file name
                             ' that contains this base name, counts as already fetched.
                             ' Containment, not equality, is tested.
                             If items_archive.title.Equals(items_archive_out.title) = True Or _
-                            items_archive.file_name.IndexOf(items_archive_out.file_name) > -1 Then check_it = True
+                            items_archive.file_name.IndexOf(items_archive_out.file_name) > -1 Then already_fetched = True
                         End If
                     Next
 
                     ' The list is oldest-first, so the first candidate not in the archive is
                     ' taken. The GoTo leaves items_items_out on it for the code below.
-                    If check_it = False Then
-                        ledger_ok = True
+                    If already_fetched = False Then
+                        episode_found = True
                         ledger_flag = True
-                        GoTo find_ledger_item
+                        GoTo archive_check_done
                     End If
                 Next
             End If
-find_ledger_item:
+archive_check_done:
 
-            If ledger_ok = True Then
+            If episode_found = True Then
 
                 ' owners becomes the number of candidates after the chosen one, which is the count
                 ' of new episodes still waiting. With 5 candidates and the chosen one at index 2,
                 ' 5 - (2 + 1) = 2. It is shown in the header row's column 3.
-                owners_num = items_items_out_list.IndexOf(items_items_out) + 1
-                owners_num = items_items_out_list.Count - owners_num
+                owners_num = candidate_list.IndexOf(items_items_out) + 1
+                owners_num = candidate_list.Count - owners_num
 
                 items_header.owners = owners_num.ToString
             Else
                 items_header.owners = "0"
             End If
 
-            If ledger_ok = True Then
+            If episode_found = True Then
 
 
                 ' The enclosure length becomes the expected size. Duration is cleared and later
                 ' filled from the downloaded file, or set to "0".
-                total_dur = Int64.Parse(items_items_out.duration)
+                expected_size = Int64.Parse(items_items_out.duration)
                 items_items_out.duration = ""
 
                 ' The full URL is kept for the request before file_name is cut to its last
@@ -946,19 +946,19 @@ find_ledger_item:
                         Dim prxy As WebProxy
                         prxy = New WebProxy(proxy_addr & ":" & proxy_port, True)
                         prxy.Credentials = New NetworkCredential(proxy_uid, proxy_pwd)
-                        wreq.Proxy = CType(prxy, IWebProxy)
+                        wreq.Proxy = prxy
                     End If
 
-                    li_response_stream = wreq.GetResponse()
+                    web_response = wreq.GetResponse()
 
-                    lstream = li_response_stream.GetResponseStream
+                    lstream = web_response.GetResponseStream
 
 
                     ' CreateNew fails rather than overwrite. Any failure during the download lands
                     ' in the catch, which deletes the partial file.
                     pstream_out = New FileStream(path_netcasts & items_header.title & "\" & items_items_out.file_name, FileMode.CreateNew, FileAccess.Write)
 
-                    content_length = 0
+                    received_bytes = 0
                     bytebuffer.Initialize()
 
                     progPanel.Visible = True
@@ -968,24 +968,24 @@ find_ledger_item:
                         bytebuffer_length = lstream.Read(bytebuffer, 0, 20480)
                         If bytebuffer_length > 0 Then pstream_out.Write(bytebuffer, 0, bytebuffer_length)
 
-                        content_length = content_length + bytebuffer_length
+                        received_bytes = received_bytes + bytebuffer_length
 
-                        ' Raising total_dur when more bytes arrive than the enclosure declared
+                        ' Raising expected_size when more bytes arrive than the enclosure declared
                         ' keeps the ratio at or below 1, so the progress value never exceeds 100.
-                        ' total_dur is at least 1000, because smaller lengths were replaced by
+                        ' expected_size is at least 1000, because smaller lengths were replaced by
                         ' 3,000,000, so the division never meets zero.
-                        If content_length > total_dur Then total_dur = content_length
+                        If received_bytes > expected_size Then expected_size = received_bytes
 
                         ' A full ratio shows as 99, so 100 appears only once the stream reports
                         ' its end. For example, 1,500,000 of 3,000,000 bytes shows 50.
-                        If CDbl(content_length / total_dur) * 100 = 100 Then
+                        If (received_bytes / expected_size) * 100 = 100 Then
                             ProgressBar1.Value = 99
                         Else
-                            ProgressBar1.Value = CInt(CDbl(content_length / total_dur) * 100)
+                            ProgressBar1.Value = CInt((received_bytes / expected_size) * 100)
                         End If
 
                         ' Bytes are divided by 1,000,000, so 2,500,000 shows as "2.500 mb".
-                        lblProgress.Text = " Received: " & Format(content_length / 1000000, "##0.000") & " mb"
+                        lblProgress.Text = " Received: " & Format(received_bytes / 1000000, "##0.000") & " mb"
 
                         Application.DoEvents()
 
@@ -995,7 +995,7 @@ find_ledger_item:
                         If cancel_scan >= 30 Then
                             Application.DoEvents()
                             lstream.Close()
-                            li_response_stream.Close()
+                            web_response.Close()
                             If Not pstream_out Is Nothing Then
                                 pstream_out.Close()
                             End If
@@ -1021,14 +1021,14 @@ find_ledger_item:
                     Application.DoEvents()
 
                     lstream.Close()
-                    li_response_stream.Close()
+                    web_response.Close()
                     pstream_out.Close()
 
                 Catch ex As Exception
                     Application.DoEvents()
                     Try
                         lstream.Close()
-                        li_response_stream.Close()
+                        web_response.Close()
                         If Not pstream_out Is Nothing Then
                             pstream_out.Close()
                         End If
@@ -1048,7 +1048,7 @@ find_ledger_item:
                 ' size. An expected 3,000,000 with 2,999,400 received gives 1.
                 If File.Exists(path_netcasts & items_header.title & "\" & items_items_out.file_name) Then
                     FileLen(path_netcasts & items_header.title & "\" & items_items_out.file_name).ToString()
-                    If total_dur - 500 > FileLen(path_netcasts & items_header.title & "\" & items_items_out.file_name) Then
+                    If expected_size - 500 > FileLen(path_netcasts & items_header.title & "\" & items_items_out.file_name) Then
                         size_error = 1
                     End If
                 End If
@@ -1154,9 +1154,9 @@ find_ledger_item:
 
         End If
 
-        If ledger_ok = True Then
+        If episode_found = True Then
 
-            find_netcast_flag = 0
+            trailing_count = 0
             max_group_programmes = 0
 
             If items_header.activity_type.IndexOf("GROUP") <> -1 Then
@@ -1164,15 +1164,15 @@ find_ledger_item:
                 ' 3 and a non-numeric pair gives 0.
                 max_group_programmes = CInt(Val(items_header.activity_type.Substring(items_header.activity_type.IndexOf("GROUP") + 5, 2)))
 
-                find_netcast_flag = 0
+                trailing_count = 0
                 ' Only the run of this netcast's items at the end of active_list is counted,
                 ' because any other netcast's item resets the count. A list ending A, B, B, B with
                 ' header B gives 3.
                 For Each dummy_items In active_list
                     If dummy_items.netcast.Equals(items_header.title) Then
-                        find_netcast_flag = find_netcast_flag + 1
+                        trailing_count = trailing_count + 1
                     Else
-                        find_netcast_flag = 0
+                        trailing_count = 0
                     End If
                 Next
 
@@ -1185,7 +1185,7 @@ find_ledger_item:
         ' is set to 01/01/1999. That date is older than any real scan, so the next pass picks this
         ' feed again and is not stopped by the row-icon check. Otherwise the date becomes Now.
         ' Without GROUP the limit is 0, so the date is always Now.
-        If ledger_ok = True And find_netcast_flag < max_group_programmes Then
+        If episode_found = True And trailing_count < max_group_programmes Then
             items_header.last_scan_date = "01/01/1999"
         Else
             items_header.last_scan_date = CStr(Now)

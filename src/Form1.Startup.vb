@@ -202,11 +202,11 @@ Partial Public Class Form1
         Dim avgBitRate As Long = 0
         ' Bit rates in kbps, indexed by the header's bit-rate index. Entries 0 and 15 are never
         ' read because those indexes are skipped.
-        Dim quarter1Mpeg1() As Integer = {0, 32, 64, 96, 128, 160, 192, 224, 256, 288, 320, 352, 384, 416, 448, 0}
-        Dim quarter2Mpeg1() As Integer = {0, 32, 48, 56, 64, 80, 96, 112, 128, 160, 192, 224, 256, 320, 384, 0}
-        Dim quarter3Mpeg1() As Integer = {0, 32, 40, 48, 56, 64, 80, 96, 112, 128, 160, 192, 224, 256, 320, 0}
-        Dim quarter1Mpeg2() As Integer = {0, 32, 48, 56, 64, 80, 96, 112, 128, 144, 160, 176, 192, 224, 256, 0}
-        Dim quarter2Mpeg2() As Integer = {0, 8, 16, 24, 32, 40, 48, 56, 64, 80, 96, 112, 128, 144, 160, 0}
+        Dim mpeg1Layer1Rates() As Integer = {0, 32, 64, 96, 128, 160, 192, 224, 256, 288, 320, 352, 384, 416, 448, 0}
+        Dim mpeg1Layer2Rates() As Integer = {0, 32, 48, 56, 64, 80, 96, 112, 128, 160, 192, 224, 256, 320, 384, 0}
+        Dim mpeg1Layer3Rates() As Integer = {0, 32, 40, 48, 56, 64, 80, 96, 112, 128, 160, 192, 224, 256, 320, 0}
+        Dim mpeg2Layer1Rates() As Integer = {0, 32, 48, 56, 64, 80, 96, 112, 128, 144, 160, 176, 192, 224, 256, 0}
+        Dim mpeg2Layer23Rates() As Integer = {0, 8, 16, 24, 32, 40, 48, 56, 64, 80, 96, 112, 128, 144, 160, 0}
 
         Dim mpegVersion As Integer = 0
         Dim layer As Integer = 0
@@ -215,10 +215,10 @@ Partial Public Class Form1
         Dim mpeg1Layer1Count As Integer = 0
         Dim mpeg1Layer2Count As Integer = 0
         Dim mpeg1Layer3Count As Integer = 0
-        Dim mpeg2Layer2Count As Integer = 0
-        Dim mpeg2Layer3Count As Integer = 0
+        Dim mpeg2Layer1Count As Integer = 0
+        Dim mpeg2Layer23Count As Integer = 0
         Dim maxCount As Integer = 0
-        Dim VBRCheck As Boolean = False
+        Dim startFound As Boolean = False
         Dim startPos As Long = 0
         Dim objFS As FileStream = Nothing
 
@@ -266,9 +266,9 @@ Partial Public Class Form1
                         ElseIf mpegVersion = 3 And layer = 1 Then
                             mpeg1Layer3Count = mpeg1Layer3Count + 1
                         ElseIf mpegVersion = 2 And layer = 3 Then
-                            mpeg2Layer2Count = mpeg2Layer2Count + 1
+                            mpeg2Layer1Count = mpeg2Layer1Count + 1
                         ElseIf mpegVersion = 2 And (layer = 2 Or layer = 1) Then
-                            mpeg2Layer3Count = mpeg2Layer3Count + 1
+                            mpeg2Layer23Count = mpeg2Layer23Count + 1
                         End If
 
                         objFS.Position = objFS.Position + 200
@@ -291,19 +291,19 @@ Partial Public Class Form1
             objReader.Close()
 
             ' figure out which is the max count
-            If mpeg1Layer1Count > mpeg1Layer2Count And mpeg1Layer1Count > mpeg1Layer3Count And mpeg1Layer1Count > mpeg2Layer2Count And mpeg1Layer1Count > mpeg2Layer3Count Then
+            If mpeg1Layer1Count > mpeg1Layer2Count And mpeg1Layer1Count > mpeg1Layer3Count And mpeg1Layer1Count > mpeg2Layer1Count And mpeg1Layer1Count > mpeg2Layer23Count Then
                 maxCount = 1
             End If
-            If mpeg1Layer2Count > mpeg1Layer1Count And mpeg1Layer2Count > mpeg1Layer3Count And mpeg1Layer2Count > mpeg2Layer2Count And mpeg1Layer2Count > mpeg2Layer3Count Then
+            If mpeg1Layer2Count > mpeg1Layer1Count And mpeg1Layer2Count > mpeg1Layer3Count And mpeg1Layer2Count > mpeg2Layer1Count And mpeg1Layer2Count > mpeg2Layer23Count Then
                 maxCount = 2
             End If
-            If mpeg1Layer3Count > mpeg1Layer1Count And mpeg1Layer3Count > mpeg1Layer2Count And mpeg1Layer3Count > mpeg2Layer2Count And mpeg1Layer3Count > mpeg2Layer3Count Then
+            If mpeg1Layer3Count > mpeg1Layer1Count And mpeg1Layer3Count > mpeg1Layer2Count And mpeg1Layer3Count > mpeg2Layer1Count And mpeg1Layer3Count > mpeg2Layer23Count Then
                 maxCount = 3
             End If
-            If mpeg2Layer2Count > mpeg1Layer1Count And mpeg2Layer2Count > mpeg1Layer2Count And mpeg2Layer2Count > mpeg1Layer3Count And mpeg2Layer2Count > mpeg2Layer3Count Then
+            If mpeg2Layer1Count > mpeg1Layer1Count And mpeg2Layer1Count > mpeg1Layer2Count And mpeg2Layer1Count > mpeg1Layer3Count And mpeg2Layer1Count > mpeg2Layer23Count Then
                 maxCount = 4
             End If
-            If mpeg2Layer3Count > mpeg1Layer1Count And mpeg2Layer3Count > mpeg1Layer2Count And mpeg2Layer3Count > mpeg1Layer3Count And mpeg2Layer3Count > mpeg2Layer2Count Then
+            If mpeg2Layer23Count > mpeg1Layer1Count And mpeg2Layer23Count > mpeg1Layer2Count And mpeg2Layer23Count > mpeg1Layer3Count And mpeg2Layer23Count > mpeg2Layer1Count Then
                 maxCount = 5
             End If
 
@@ -333,19 +333,19 @@ Partial Public Class Form1
 
                     If Not layer = 0 And Not bitRateIndex = 0 And Not bitRateIndex = 15 And Not sampleIndex = 3 Then
                         If mpegVersion = 3 And layer = 3 And maxCount = 1 Then
-                            avgBitRate = avgBitRate + quarter1Mpeg1(bitRateIndex)
+                            avgBitRate = avgBitRate + mpeg1Layer1Rates(bitRateIndex)
                             numFrames = numFrames + 1
                         ElseIf mpegVersion = 3 And layer = 2 And maxCount = 2 Then
-                            avgBitRate = avgBitRate + quarter2Mpeg1(bitRateIndex)
+                            avgBitRate = avgBitRate + mpeg1Layer2Rates(bitRateIndex)
                             numFrames = numFrames + 1
                         ElseIf mpegVersion = 3 And layer = 1 And maxCount = 3 Then
-                            avgBitRate = avgBitRate + quarter3Mpeg1(bitRateIndex)
+                            avgBitRate = avgBitRate + mpeg1Layer3Rates(bitRateIndex)
                             numFrames = numFrames + 1
                         ElseIf mpegVersion = 2 And layer = 3 And maxCount = 4 Then
-                            avgBitRate = avgBitRate + quarter1Mpeg2(bitRateIndex)
+                            avgBitRate = avgBitRate + mpeg2Layer1Rates(bitRateIndex)
                             numFrames = numFrames + 1
                         ElseIf mpegVersion = 2 And (layer = 2 Or layer = 1) And maxCount = 5 Then
-                            avgBitRate = avgBitRate + quarter2Mpeg2(bitRateIndex)
+                            avgBitRate = avgBitRate + mpeg2Layer23Rates(bitRateIndex)
                             numFrames = numFrames + 1
                         End If
                         ' skip ahead 200 bytes to the next frame sync (average 209 bytes for 64kb and 11kHz file)
@@ -354,10 +354,10 @@ Partial Public Class Form1
                         ' so the bytes before it are left out of the length. The scan then jumps
                         ' to the middle, so bit rates come from the same window as the first pass.
                         ' After that, each frame advances 400 bytes.
-                        If Not VBRCheck Then
+                        If Not startFound Then
                             startPos = objFS.Position()
                             objFS.Position = framePos
-                            VBRCheck = True
+                            startFound = True
                         Else
                             objFS.Position = objFS.Position + 200
                         End If

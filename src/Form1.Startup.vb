@@ -437,14 +437,14 @@ Partial Public Class Form1
     ''' </summary>
     Public Function trim_archive() As VariantType
 
-        Dim galUniqueNetcast As New ArrayList
-        Dim trimmedArchive As New ArrayList
+        Dim netcastTitles As New ArrayList
+        Dim allEntries As New ArrayList
         Dim i As Integer = 0
         Dim objReader As StreamReader
         Dim netcast_content As Netcast_archive
         Dim objwriter As StreamWriter
-        Dim netcast_url As String = ""
-        Dim dispList As New ArrayList
+        Dim netcast_title As String = ""
+        Dim keptEntries As New ArrayList
 
         If Not File.Exists(path_data & "netcast_header.dat") Then Return VariantType.Null
 
@@ -456,14 +456,14 @@ Partial Public Class Form1
             Do While objReader.Peek() >= 0
 
                 objReader.ReadLine()
-                netcast_url = objReader.ReadLine()
+                netcast_title = objReader.ReadLine()
                 objReader.ReadLine()
                 objReader.ReadLine()
                 objReader.ReadLine()
                 objReader.ReadLine()
                 objReader.ReadLine()
                 objReader.ReadLine()
-                galUniqueNetcast.Add(netcast_url)
+                netcastTitles.Add(netcast_title)
 
             Loop
 
@@ -474,7 +474,7 @@ Partial Public Class Form1
 
         End Try
 
-        If galUniqueNetcast.Count = 0 Then Return VariantType.Null
+        If netcastTitles.Count = 0 Then Return VariantType.Null
 
         ' A missing archive is created empty, since there is nothing to trim.
         If Not File.Exists(path_data & old_netcasts) Then
@@ -493,7 +493,7 @@ Partial Public Class Form1
                 ' Reading stops at the first entry whose file name doesn't end in ".mp3". That
                 ' entry and all later ones are lost when the file is rewritten.
                 If Not netcast_content.file_name.ToLower.EndsWith(".mp3") Then Exit Do
-                trimmedArchive.Add(netcast_content)
+                allEntries.Add(netcast_content)
 
             Loop
 
@@ -504,7 +504,7 @@ Partial Public Class Form1
         End Try
 
         Try
-            If trimmedArchive.Count = 0 Then
+            If allEntries.Count = 0 Then
                 File.CreateText(path_data & old_netcasts).Close()
                 Return VariantType.Null
             End If
@@ -512,18 +512,18 @@ Partial Public Class Form1
             ' New entries sit at the end, so after reversing, the first 100 matches per show are
             ' the newest. A show with 150 entries keeps its last 100. A value listed twice in the
             ' header file adds its entries twice.
-            trimmedArchive.Reverse()
+            allEntries.Reverse()
 
-            For Each netcast_url In galUniqueNetcast
+            For Each netcast_title In netcastTitles
 
                 i = 0
 
-                For Each netcast_content In trimmedArchive
+                For Each netcast_content In allEntries
 
-                    If netcast_content.netcast.Equals(netcast_url) Then
+                    If netcast_content.netcast.Equals(netcast_title) Then
                         i = i + 1
                         If i <= 100 Then
-                            dispList.Add(netcast_content)
+                            keptEntries.Add(netcast_content)
                         End If
                     End If
 
@@ -533,7 +533,7 @@ Partial Public Class Form1
 
             ' Restores oldest-first order. Output is grouped by show, with the header file's last
             ' show first.
-            dispList.Reverse()
+            keptEntries.Reverse()
 
         Catch
         End Try
@@ -542,7 +542,7 @@ Partial Public Class Form1
             ' CreateText empties the file before the kept entries are written back.
             objwriter = File.CreateText(path_data & old_netcasts)
             Try
-                For Each netcast_content In dispList
+                For Each netcast_content In keptEntries
                     objwriter.WriteLine(netcast_content.netcast)
                     objwriter.WriteLine(netcast_content.title)
                     objwriter.WriteLine(netcast_content.file_name)
@@ -586,7 +586,7 @@ Partial Public Class Form1
         Dim item As ListViewItem
         Dim viewable_item_height As Integer = 0
         Dim viewable_item_count As Integer = 0
-        Dim ledger_blue As Boolean = True
+        Dim ledger_tinted As Boolean = True
 
         ' TopItem below needs at least one row.
         If lv1.Items.Count = 0 Then Exit Function
@@ -611,12 +611,12 @@ Partial Public Class Form1
 
                 item = lv1.Items(i)
 
-                If ledger_blue Then
+                If ledger_tinted Then
                     item.BackColor = Color.FromArgb(239, 236, 188)
-                    ledger_blue = False
+                    ledger_tinted = False
                 Else
                     item.BackColor = Color.White
-                    ledger_blue = True
+                    ledger_tinted = True
                 End If
 
             Next

@@ -10,7 +10,7 @@ Partial Public Class Form1
     Function FixDate(ByVal rawDate As String) As DateTime
         Dim cnt As Integer
         Dim currDate, fixedDate As DateTime
-        Dim tempDate, MMM, MM, yyyy, Time1, dd, tc As String
+        Dim tempDate, MMM, dayText, fromMonth, Time1, dd, year_str As String
         Dim letter As String
         Dim HH_str, MM_str, SS_str As String
         currDate = Now
@@ -36,11 +36,11 @@ Partial Public Class Form1
                 'if the date could not be passed, then fix it
 
                 'get the substrings - first is the day - second the year time zone etc.
-                MM = ""
-                yyyy = ""
+                dayText = ""
+                fromMonth = ""
                 MMM = ""
                 dd = ""
-                tc = ""
+                year_str = ""
                 Time1 = ""
                 letter = ""
                 HH_str = ""
@@ -48,74 +48,74 @@ Partial Public Class Form1
                 SS_str = ""
                 cnt = tempDate.IndexOf("jan", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "Jan"
                 End If
                 cnt = tempDate.IndexOf("feb", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "Feb"
                 End If
                 cnt = tempDate.IndexOf("mar", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "Mar"
                 End If
                 cnt = tempDate.IndexOf("apr", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "Apr"
                 End If
                 cnt = tempDate.IndexOf("may", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "May"
                 End If
                 cnt = tempDate.IndexOf("jun", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "Jun"
                 End If
                 cnt = tempDate.IndexOf("jul", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "Jul"
                 End If
                 cnt = tempDate.IndexOf("aug", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "Aug"
                 End If
                 cnt = tempDate.IndexOf("sep", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "Sep"
                 End If
                 cnt = tempDate.IndexOf("oct", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "Oct"
                 End If
                 cnt = tempDate.IndexOf("nov", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "Nov"
                 End If
                 cnt = tempDate.IndexOf("dec", 0, tempDate.Length, StringComparison.InvariantCultureIgnoreCase)
                 If cnt > -1 Then
-                    MM = tempDate.Substring(0, cnt)
-                    yyyy = tempDate.Substring(cnt, tempDate.Length - cnt)
+                    dayText = tempDate.Substring(0, cnt)
+                    fromMonth = tempDate.Substring(cnt, tempDate.Length - cnt)
                     MMM = "Dec"
                 End If
 
@@ -125,12 +125,12 @@ Partial Public Class Form1
                     MMM = currDate.Month
                 End If
 
-                MM = MM.Trim
-                yyyy = yyyy.Trim
+                dayText = dayText.Trim
+                fromMonth = fromMonth.Trim
 
                 'Grab the first two characters that are numeric (day)
-                For cnt = 0 To MM.Length - 1
-                    letter = MM.Substring(cnt, 1)
+                For cnt = 0 To dayText.Length - 1
+                    letter = dayText.Substring(cnt, 1)
                     If IsNumeric(letter) Then
                         dd = dd & letter
                     Else
@@ -141,28 +141,28 @@ Partial Public Class Form1
                 If Val(dd) < 1 Or Val(dd) > 31 Then dd = 1
 
                 'Find the first numeric location and save it as (cnt)
-                For cnt = 0 To yyyy.Length - 1
-                    If IsNumeric(yyyy.Substring(cnt, 1)) Then Exit For
+                For cnt = 0 To fromMonth.Length - 1
+                    If IsNumeric(fromMonth.Substring(cnt, 1)) Then Exit For
                 Next
-                For cnt = cnt To yyyy.Length - 1
-                    letter = yyyy.Substring(cnt, 1)
+                For cnt = cnt To fromMonth.Length - 1
+                    letter = fromMonth.Substring(cnt, 1)
                     If IsNumeric(letter) Then
-                        'assign the year to tc
-                        tc = tc & letter
+                        'assign the year to year_str
+                        year_str = year_str & letter
                     Else
                         Exit For
                     End If
                 Next
-                If tc.Length = 2 Then tc = "20" & tc
+                If year_str.Length = 2 Then year_str = "20" & year_str
                 'check if the year is between 1990 and 3000
-                If Val(tc) < 1990 Or Val(tc) > 3000 Then
+                If Val(year_str) < 1990 Or Val(year_str) > 3000 Then
                     currDate = Now
-                    tc = currDate.Year
+                    year_str = currDate.Year
                 End If
 
-                cnt = yyyy.LastIndexOf(":")
+                cnt = fromMonth.LastIndexOf(":")
                 If cnt > -1 Then
-                    letter = yyyy.Substring(cnt - 5)
+                    letter = fromMonth.Substring(cnt - 5)
                     If letter.Length >= 8 Then
                         HH_str = letter.Substring(0, 2)
                         MM_str = letter.Substring(3, 2)
@@ -180,7 +180,7 @@ Partial Public Class Form1
                     Time1 = "00:00:01"
                 End If
 
-                tempDate = dd & " " & MMM & " " & tc & " " & Time1
+                tempDate = dd & " " & MMM & " " & year_str & " " & Time1
 
                 fixedDate = CDate(tempDate)
             End Try

@@ -240,14 +240,14 @@ Partial Public Class Form1
         Dim xNode As Xml.XmlNode
         Dim str_scan As String
         Dim lv_index As Integer
-        Dim alFixRetry As Object
+        Dim any_failed As Object
         Dim cnt As Integer
         Dim webRq As Net.WebRequest
         Dim webRp As Net.WebResponse = Nothing
         Dim IOS As IO.Stream
         Dim foundProxy As System.Net.WebProxy
-        Dim fixNetcast, fixTitle As String
-        Dim str_length, cnt_fail As Long
+        Dim fixPubDate, fixTitle As String
+        Dim expected_length, total_read As Long
         Dim attCol As Xml.XmlAttributeCollection
         Dim tNode As Xml.XmlNode
         Dim xReader As Xml.XmlDocument
@@ -257,21 +257,21 @@ Partial Public Class Form1
         Dim nc_card As New Netcast_items
         Dim sFilestream As IO.FileStream
         Dim fsNetcasts As IO.StreamWriter
-        Dim ledg_ext As String
-        Dim cnt_item As Integer
+        Dim file_ext As String
+        Dim fail_count As Integer
         Dim just_downloaded As Boolean
         Dim feed_read As Boolean
         cBytes = 0
         str_scan = ""
         fixTitle = ""
-        fixNetcast = ""
+        fixPubDate = ""
         cnt = 0
         just_downloaded = False
-        alFixRetry = False
-        str_length = 0
-        cnt_fail = 0
-        cnt_item = 0
-        ledg_ext = ""
+        any_failed = False
+        expected_length = 0
+        total_read = 0
+        fail_count = 0
+        file_ext = ""
         lv_index = 0
         lblScanNext.Text = "Retrying Failed Items"
         If alNetcast.Count = 0 Then
@@ -283,7 +283,7 @@ Partial Public Class Form1
         For cnt = 0 To alNetcast.Count - 1
             nc_card = alNetcast.Item(cnt)
             If nc_card.status.IndexOf("#SF") > -1 Then
-                alFixRetry = True
+                any_failed = True
                 str_scan = ""
                 just_downloaded = False
                 feed_read = False
@@ -322,9 +322,9 @@ Partial Public Class Form1
                             fixTitle = System.Text.RegularExpressions.Regex.Replace(fixTitle, "[^\w\x20\.@-]", "")
 
                             tNode = xNode.SelectSingleNode("pubDate")
-                            fixNetcast = tNode.InnerText
+                            fixPubDate = tNode.InnerText
 
-                            If fixTitle.Equals(nc_card.title) And fixNetcast.Equals(nc_card.pub_date) Then
+                            If fixTitle.Equals(nc_card.title) And fixPubDate.Equals(nc_card.pub_date) Then
                                 tNode = xNode.SelectSingleNode("enclosure")
                                 attCol = tNode.Attributes
                                 tNode = attCol.ItemOf("url")
@@ -336,11 +336,11 @@ Partial Public Class Form1
                                 End If
                                 tNode = attCol.ItemOf("length")
                                 If tNode.Value = "" Then
-                                    str_length = 0
+                                    expected_length = 0
                                 Else
-                                    str_length = tNode.Value
+                                    expected_length = tNode.Value
                                 End If
-                                If str_length < 1000 Then str_length = 3000000
+                                If expected_length < 1000 Then expected_length = 3000000
                                 just_downloaded = True
                                 Exit For
                             End If
@@ -361,13 +361,13 @@ Partial Public Class Form1
                             nc_card.file_name = nc_card.file_name.Substring(nc_card.file_name.LastIndexOfAny("/""\") + 1)
                             nc_card.file_name = System.Text.RegularExpressions.Regex.Replace(nc_card.file_name, "[\n\x5c\x2f\x3a\x2a\x3f\x22\x3c\x3f\x7c]", "")
                             If nc_card.file_name.ToLower.EndsWith(".mp3") = True Then
-                                ledg_ext = ".mp3"
+                                file_ext = ".mp3"
                             End If
 
                             If IO.File.Exists(path_netcasts & retry.title & "\" & nc_card.file_name) Then
                                 nc_card.file_name = Now()
                                 nc_card.file_name = System.Text.RegularExpressions.Regex.Replace(nc_card.file_name, "[\n\x5c\x2f\x3a\x2a\x3f\x22\x3c\x3f\x7c]", "")
-                                nc_card.file_name = nc_card.file_name & ledg_ext
+                                nc_card.file_name = nc_card.file_name & file_ext
                             End If
 
                             'lock the list before using it
@@ -414,7 +414,7 @@ Partial Public Class Form1
 
                             sFilestream = New IO.FileStream(path_netcasts & retry.title & "\" & nc_card.file_name, IO.FileMode.CreateNew, IO.FileAccess.Write)
 
-                            cnt_fail = 0
+                            total_read = 0
                             cBuffer.Initialize()
                             progPanel.Visible = True
                             Application.DoEvents()
@@ -424,14 +424,14 @@ Partial Public Class Form1
                                     sFilestream.Write(cBuffer, 0, cBytes)
                                 End If
 
-                                cnt_fail = cnt_fail + cBytes
-                                If cnt_fail > str_length Then str_length = cnt_fail
-                                If (cnt_fail / str_length) * 100 = 100 Then
+                                total_read = total_read + cBytes
+                                If total_read > expected_length Then expected_length = total_read
+                                If (total_read / expected_length) * 100 = 100 Then
                                     ProgressBar1.Value = 99
                                 Else
-                                    ProgressBar1.Value = CInt((cnt_fail / str_length) * 100)
+                                    ProgressBar1.Value = CInt((total_read / expected_length) * 100)
                                 End If
-                                lblProgress.Text = " Received: " & Format((cnt_fail / 1000000), "##0.000") & " mb"
+                                lblProgress.Text = " Received: " & Format((total_read / 1000000), "##0.000") & " mb"
 
                                 If cancel_scan >= 30 Then
                                     Application.DoEvents()
@@ -478,7 +478,7 @@ Partial Public Class Form1
 
                         Try
                             If IO.File.Exists(path_netcasts & retry.title & "\" & nc_card.file_name) Then
-                                If str_length - 500 > FileLen(path_netcasts & retry.title & "\" & nc_card.file_name) Then
+                                If expected_length - 500 > FileLen(path_netcasts & retry.title & "\" & nc_card.file_name) Then
                                 End If
 
                                 'If file is good, then
@@ -489,10 +489,10 @@ Partial Public Class Form1
 
                             Else
 
-                                cnt_item = Integer.Parse(nc_card.status.Substring(nc_card.status.IndexOf("#SF") + 3, 2))
-                                cnt_item = cnt_item + 1
+                                fail_count = Integer.Parse(nc_card.status.Substring(nc_card.status.IndexOf("#SF") + 3, 2))
+                                fail_count = fail_count + 1
 
-                                If cnt_item > 3 Then
+                                If fail_count > 3 Then
                                     'did it fail 3 times?
                                     'If yes then change status to #sfx and archive the netcast
                                     nc_card.status = "#P0#SFX"
@@ -508,10 +508,10 @@ Partial Public Class Form1
                                     fsNetcasts.Close()
                                     lock_nc_archive = False
 
-                                ElseIf cnt_item < 10 Then
-                                    nc_card.status = "#P0#SF" & "0" & cnt_item.ToString()
+                                ElseIf fail_count < 10 Then
+                                    nc_card.status = "#P0#SF" & "0" & fail_count.ToString()
                                 Else
-                                    nc_card.status = "#P0#SF" & cnt_item.ToString()
+                                    nc_card.status = "#P0#SF" & fail_count.ToString()
                                 End If
 
                             End If
@@ -526,7 +526,7 @@ Partial Public Class Form1
                     End If
                     alNetcast(cnt) = nc_card
                     'save the netcasts that are not marked #SFX to file
-                    If alFixRetry = True Then
+                    If any_failed = True Then
                         'rewrite new_netcasts.dat file using array list
                         alRetry.Clear()
                         For Each nc_card In alNetcast
@@ -564,7 +564,7 @@ Partial Public Class Form1
                 Return alRetry
             End If
         Next
-        If alFixRetry = True Then
+        If any_failed = True Then
             Return alRetry
         End If
         Return alNetcast

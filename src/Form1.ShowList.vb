@@ -25,9 +25,9 @@ Partial Public Class Form1
         Dim a_items As New Netcast_items
         Dim i As Integer = 0
         Dim l As Integer = 0
-        Dim ddd As DateTime
+        Dim row_date As DateTime
         Dim cDefault As Color = Color.Green
-        Dim t As Integer = 0
+        Dim row_count As Integer = 0
         Dim hl As Integer = -1
         Dim ok_display As Boolean = False
 
@@ -97,8 +97,8 @@ Partial Public Class Form1
                 Dim lvi As ListViewItem = lv1.Items.Add(" " & a_header.title)
 
                 lvi.ImageIndex = 0
-                ddd = Me.FixDate(a_header.last_cast_date)
-                lvi.SubItems.Add(Format(ddd, "dd MMM yy"))
+                row_date = Me.FixDate(a_header.last_cast_date)
+                lvi.SubItems.Add(Format(row_date, "dd MMM yy"))
                 lvi.SubItems.Add("")
                 ' Column 3 holds the owners only on feed rows, and episode rows leave it empty.
                 ' lv1_ItemSelectionChanged relies on this to tell the two kinds apart.
@@ -113,17 +113,17 @@ Partial Public Class Form1
                 End If
 
                 If netcast.Equals(a_header.title) Then
-                    hl = t
+                    hl = row_count
                 End If
                 ' "Short" lists the feeds without their episodes.
                 If Not netcast.Equals("Short") Then
                     For Each a_items In d_alNetcast
                         If a_items.netcast.Equals(a_header.title) Then
                             lvi = lv1.Items.Add("     " & a_items.title)
-                            t = t + 1
+                            row_count = row_count + 1
                             lvi.ForeColor = cDefault
-                            ddd = Me.FixDate(a_items.pub_date)
-                            lvi.SubItems.Add(ddd.ToString("dd MMM yy"))
+                            row_date = Me.FixDate(a_items.pub_date)
+                            lvi.SubItems.Add(row_date.ToString("dd MMM yy"))
                             lvi.SubItems.Add(formatDuration(a_items.duration))
                             lvi.SubItems.Add("")
                             ' Status markers: #SX is waiting to be sent, #SF is failed and #SFX is
@@ -147,8 +147,8 @@ Partial Public Class Form1
                         End If
                     Next
                 End If
-                ' t counts the rows added so far, the feed row plus its episodes.
-                t = t + 1
+                ' row_count counts the rows added so far, the feed row plus its episodes.
+                row_count = row_count + 1
             End If
         Next
         lv1.Update()
@@ -339,7 +339,7 @@ Partial Public Class Form1
     ''' </summary>
     Function move_up() As VariantType
         Dim h_found As Integer = 0
-        Dim x As Integer
+        Dim swap_index As Integer
         Dim p_tmp_sync As String = ""
         Dim l_a As System.Windows.Forms.ListView.SelectedListViewItemCollection
         Dim a_header, c_header As New Netcast_header
@@ -382,12 +382,12 @@ Partial Public Class Form1
         Next
 
         If h_found = 0 Then 'wrap around to the bottom
-            x = galHeader.Count - 1
+            swap_index = galHeader.Count - 1
         Else
-            x = h_found - 1
+            swap_index = h_found - 1
         End If
 
-        c_header = DirectCast(galHeader(x), Netcast_header)
+        c_header = DirectCast(galHeader(swap_index), Netcast_header)
 
         ' The two headers trade their last_scan_date values as well as their places, so the saved
         ' dates stay with the positions rather than with the feeds when sort_header runs.
@@ -395,7 +395,7 @@ Partial Public Class Form1
         c_header.last_scan_date = p_tmp_sync
         a_header = DirectCast(galHeader(h_found), Netcast_header)
         a_header.last_scan_date = tmp_sync
-        galHeader(h_found) = c_header : galHeader(x) = a_header
+        galHeader(h_found) = c_header : galHeader(swap_index) = a_header
 
         Add_netcast_form.sort_header()
         dispList("Full", d_alNetcast)
@@ -408,7 +408,7 @@ Partial Public Class Form1
 
     Function move_down() As VariantType
         Dim h_found As Integer = 0
-        Dim x As Integer
+        Dim swap_index As Integer
         Dim p_tmp_sync As String = ""
         Dim l_a As System.Windows.Forms.ListView.SelectedListViewItemCollection
         Dim a_header, c_header As New Netcast_header
@@ -447,17 +447,17 @@ Partial Public Class Form1
 
         ' The bottom feed moves down by swapping with the top one.
         If h_found = galHeader.Count - 1 Then 'bring it to top
-            x = 0
+            swap_index = 0
         Else
-            x = h_found + 1
+            swap_index = h_found + 1
         End If
 
-        c_header = DirectCast(galHeader(x), Netcast_header)
+        c_header = DirectCast(galHeader(swap_index), Netcast_header)
         tmp_sync = c_header.last_scan_date
         c_header.last_scan_date = p_tmp_sync
         a_header = DirectCast(galHeader(h_found), Netcast_header)
         a_header.last_scan_date = tmp_sync
-        galHeader(h_found) = c_header : galHeader(x) = a_header
+        galHeader(h_found) = c_header : galHeader(swap_index) = a_header
 
         Add_netcast_form.sort_header()
         dispList("Full", d_alNetcast)
@@ -479,12 +479,12 @@ Partial Public Class Form1
         Dim files() As String 'Filenames to delete
         Dim del_file As String 'File name
         Dim l_a As System.Windows.Forms.ListView.SelectedListViewItemCollection
-        Dim t As MsgBoxResult
+        Dim answer As MsgBoxResult
         Dim do_uncast As Boolean = False
         Dim d_alNetcast As New ArrayList
         Dim cnt As Integer = 0
         Dim a_items As Netcast_items
-        Dim remove_sent As Boolean = False
+        Dim dropped_failed As Boolean = False
 
         If conn_ok Then
             MsgBox("Phone update in progress. Please wait for completion or cancel, then retry.", MsgBoxStyle.Information)
@@ -524,8 +524,8 @@ Partial Public Class Form1
             Exit Function
         End If
 
-        t = MsgBox("Do you really want to remove this Netcast ?", MsgBoxStyle.YesNo)
-        If t = MsgBoxResult.No Then
+        answer = MsgBox("Do you really want to remove this Netcast ?", MsgBoxStyle.YesNo)
+        If answer = MsgBoxResult.No Then
             Exit Function
         End If
 
@@ -549,7 +549,7 @@ Partial Public Class Form1
                 ' without them.
                 If cn_a_items.netcast.Equals(a_header.title) And cn_a_items.status.IndexOf("#SF") > -1 Then
                     'do not add any fail items back intentionally they cant be 'removed'
-                    remove_sent = True
+                    dropped_failed = True
                 Else
                     d_alNetcast.Add(cn_a_items)
                     If cn_a_items.netcast.Equals(a_header.title) Then
@@ -568,7 +568,7 @@ Partial Public Class Form1
             Exit Function
         End Try
 
-        If remove_sent Then
+        If dropped_failed Then
             'rewrite the new netcasts list without the failed items
             Dim objStreamWriter As StreamWriter
             Dim cn_a_items As New Netcast_items

@@ -8,7 +8,7 @@ Partial Public Class Form1
 
     Private Sub PlayEpisodeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PlayEpisodeToolStripMenuItem.Click
 
-        Dim test1 As Netcast_items = New Netcast_items
+        Dim episode As Netcast_items = New Netcast_items
         Dim filename As String
         Dim sel_items As ListView.SelectedListViewItemCollection
         Dim sel_item As ListViewItem
@@ -30,15 +30,15 @@ Partial Public Class Form1
             Dim SR As StreamReader
             SR = File.OpenText(path_data & new_netcasts)
             ' Each record is six lines. Only the first three are needed here, so the other three
-            ' are skipped to stay aligned. If no title matches, test1 keeps the last record in the
+            ' are skipped to stay aligned. If no title matches, episode keeps the last record in the
             ' file.
             Do While SR.Peek >= 0
-                test1.netcast = SR.ReadLine
-                test1.title = SR.ReadLine
-                test1.file_name = SR.ReadLine
+                episode.netcast = SR.ReadLine
+                episode.title = SR.ReadLine
+                episode.file_name = SR.ReadLine
                 ' List item text can carry leading spaces, so it is trimmed before comparing with
                 ' the stored title.
-                If test1.title.Equals(sel_item.Text.TrimStart) Then Exit Do
+                If episode.title.Equals(sel_item.Text.TrimStart) Then Exit Do
 
                 SR.ReadLine()
                 SR.ReadLine()
@@ -56,32 +56,32 @@ Partial Public Class Form1
             wm_label.Visible = True
             wm_art.Visible = True
 
-            Dim pic2 As Image
+            Dim cover_art As Image
 
             ' if there is album art, display it; if not display RSS logo
-            If (File.Exists(path_netcasts & test1.netcast & "\big_aa.img")) Then
+            If (File.Exists(path_netcasts & episode.netcast & "\big_aa.img")) Then
 
                 Try
                     ' The image is copied, as one read from a stream needs that stream open for as
                     ' long as it is drawn; Using closes the file either way.
-                    Using imgStream As New FileStream(NetcastXpress.path_netcasts & test1.netcast & "\big_aa.img", FileMode.Open)
-                        pic2 = New Bitmap(Image.FromStream(imgStream))
+                    Using imgStream As New FileStream(NetcastXpress.path_netcasts & episode.netcast & "\big_aa.img", FileMode.Open)
+                        cover_art = New Bitmap(Image.FromStream(imgStream))
                     End Using
                 Catch ex As Exception
-                    pic2 = My.Resources.logo
+                    cover_art = My.Resources.logo
                 End Try
 
             Else
-                pic2 = My.Resources.logo
+                cover_art = My.Resources.logo
             End If
 
-            wm_art.Image = pic2
+            wm_art.Image = cover_art
 
             ' Lets the cover art paint before the player starts loading the file.
             Application.DoEvents()
 
             ' set filename
-            filename = path_netcasts & test1.netcast & "\" & test1.file_name
+            filename = path_netcasts & episode.netcast & "\" & episode.file_name
             media_episode.URL = filename
 
         Catch ex As Exception
@@ -103,7 +103,7 @@ Partial Public Class Form1
     End Sub
 
     Function remove_episode() As VariantType
-        Dim netcast As Netcast_items = New Netcast_items
+        Dim episode As Netcast_items = New Netcast_items
         Dim newitems As New ArrayList
         Dim sel_items As ListView.SelectedListViewItemCollection
 
@@ -150,13 +150,13 @@ Partial Public Class Form1
             Dim SR As StreamReader
             SR = File.OpenText(path_data & new_netcasts)
             Do While SR.Peek >= 0
-                netcast.netcast = SR.ReadLine
-                netcast.title = SR.ReadLine
-                netcast.file_name = SR.ReadLine
-                netcast.pub_date = SR.ReadLine
-                netcast.status = SR.ReadLine
-                netcast.duration = SR.ReadLine
-                newitems.Add(netcast)
+                episode.netcast = SR.ReadLine
+                episode.title = SR.ReadLine
+                episode.file_name = SR.ReadLine
+                episode.pub_date = SR.ReadLine
+                episode.status = SR.ReadLine
+                episode.duration = SR.ReadLine
+                newitems.Add(episode)
             Loop
             SR.Close()
 
@@ -168,38 +168,38 @@ Partial Public Class Form1
         Try
             ' Archived records keep only three lines (netcast, title, file name), while current
             ' records keep all six.
-            Dim SR2 As StreamWriter = File.AppendText(path_data & old_netcasts)
+            Dim oldWriter As StreamWriter = File.AppendText(path_data & old_netcasts)
             ' CreateText empties new_netcasts.dat. This is only safe because every record was read
             ' into newitems first and the archive is already open.
-            Dim SR1 As StreamWriter = File.CreateText(path_data & new_netcasts)
+            Dim newWriter As StreamWriter = File.CreateText(path_data & new_netcasts)
 
-            For Each netcast In newitems
-                If netcast.title.Equals(sel_item.Text.TrimStart) Then
+            For Each episode In newitems
+                If episode.title.Equals(sel_item.Text.TrimStart) Then
                     Try
                         ' A failed delete is ignored. The record is still moved to the archive, so
                         ' the file can be left on disk with no entry listing it.
-                        If File.Exists(path_netcasts & netcast.netcast & "\" & netcast.file_name) Then
-                            File.Delete(path_netcasts & netcast.netcast & "\" & netcast.file_name)
+                        If File.Exists(path_netcasts & episode.netcast & "\" & episode.file_name) Then
+                            File.Delete(path_netcasts & episode.netcast & "\" & episode.file_name)
                         End If
                     Catch ex As Exception
                     End Try
 
-                    SR2.WriteLine(netcast.netcast)
-                    SR2.WriteLine(netcast.title)
-                    SR2.WriteLine(netcast.file_name)
+                    oldWriter.WriteLine(episode.netcast)
+                    oldWriter.WriteLine(episode.title)
+                    oldWriter.WriteLine(episode.file_name)
                 Else
-                    SR1.WriteLine(netcast.netcast)
-                    SR1.WriteLine(netcast.title)
-                    SR1.WriteLine(netcast.file_name)
-                    SR1.WriteLine(netcast.pub_date)
-                    SR1.WriteLine(netcast.status)
-                    SR1.WriteLine(netcast.duration)
+                    newWriter.WriteLine(episode.netcast)
+                    newWriter.WriteLine(episode.title)
+                    newWriter.WriteLine(episode.file_name)
+                    newWriter.WriteLine(episode.pub_date)
+                    newWriter.WriteLine(episode.status)
+                    newWriter.WriteLine(episode.duration)
 
                 End If
 
             Next
-            SR1.Close()
-            SR2.Close()
+            newWriter.Close()
+            oldWriter.Close()
 
         Catch ex As Exception
             MsgBox("Warning! There is a problem with the NetcastXpress data files. Please restore from backup to " & My.Settings.nx_root, MsgBoxStyle.Critical)

@@ -9,7 +9,6 @@ Partial Public Class Form1
     Private Sub PlayEpisodeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PlayEpisodeToolStripMenuItem.Click
 
         Dim episode As Netcast_items = New Netcast_items
-        Dim filename As String
         Dim sel_items As ListView.SelectedListViewItemCollection
         Dim sel_item As ListViewItem
 
@@ -81,8 +80,7 @@ Partial Public Class Form1
             Application.DoEvents()
 
             ' set filename
-            filename = path_netcasts & episode.netcast & "\" & episode.file_name
-            media_episode.URL = filename
+            media_episode.URL = path_netcasts & episode.netcast & "\" & episode.file_name
 
         Catch ex As Exception
             MsgBox("Warning! Problem with Windows Media Player", MsgBoxStyle.Exclamation)
@@ -214,7 +212,6 @@ Partial Public Class Form1
     Private Sub Timer_get_netcasts_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer_get_netcasts.Tick
         Dim time1 As Date = "00:00:00 AM"
         Dim lvlitems As ListViewItem
-        Dim newpic As Image
 
         ' get_netcasts processing    
         If cancel_scan > 9 Then
@@ -308,8 +305,7 @@ Partial Public Class Form1
             scan_next_dbl = scan_gap_dbl
             time1 = time1.AddSeconds(scan_next_dbl)
             lblScanNext.Text = "Next scan: " & time1.ToString("HH:mm:ss")
-            newpic = My.Resources.logo
-            PictureBox1.Image = newpic
+            PictureBox1.Image = My.Resources.logo
             Application.DoEvents()
         End If
         Timer_get_netcasts.Enabled = True       ' start the clock

@@ -1,11 +1,6 @@
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-#Region "list vars"
-
-
-#End Region
-
 #Region "fix date"
     Function FixDate(ByVal rawDate As String) As DateTime
         Dim cnt As Integer

@@ -5,16 +5,6 @@ Imports System.IO.Ports
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
-
-#Region " Component Declarations "
-#End Region
-
-#Region "CONFIG!"
-#End Region
-
 #Region " File/Archive procedures "
     ''' <summary>
     ''' Rebuilds lv1 from galHeader: one row per feed, followed by its episode rows unless netcast

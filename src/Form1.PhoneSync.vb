@@ -17,7 +17,7 @@ Partial Public Class Form1
         Dim recs_ar As Netcast_items
         Dim line As StreamWriter
         Dim lastScanDate As Date
-        Dim class_count As Integer = 0
+        Dim deviceCount As Integer = 0
         Dim m_iTransportType As Integer = 1
         Dim d_index As Integer = 0
         Dim hDevice As IntPtr = IntPtr.Zero
@@ -57,13 +57,13 @@ Partial Public Class Form1
             Try
                 m_iRet = ConnAPI.CONAInitialize(11, "Nokia", Nothing)
                 m_iRet = CONADeviceManagement.CONAOpenDM(m_hDMHandle)
-                Do While class_count = 0
-                    m_iRet = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, class_count)
+                Do While deviceCount = 0
+                    m_iRet = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, deviceCount)
                     System.Threading.Thread.Sleep(1000)
                 Loop
-                m_iRet = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, class_count)
+                m_iRet = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, deviceCount)
 
-                If class_count > 1 Then
+                If deviceCount > 1 Then
                     MsgBox("Warning! There is more than one Nokia device connected to Nokia PC Suite. Please disconnect the additional device(s) and retry.", vbExclamation)
                     closeComm()
                     lblSyncStatus.Text = ""

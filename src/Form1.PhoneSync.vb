@@ -22,7 +22,7 @@ Partial Public Class Form1
         Dim d_index As Integer = 0
         Dim hDevice As IntPtr = IntPtr.Zero
         Dim recs_ar_pc As New ArrayList
-        Dim test_album As String = ""
+        Dim sendText As String = ""
         Dim check_dup As Boolean = False
         Dim count As Integer = 0
         Dim content As CONADefinitions.CONAPI_FOLDER_CONTENT
@@ -675,13 +675,13 @@ Partial Public Class Form1
 
         ElseIf receivedText.Equals("PFR1955.REXT1") = True Then
 
-            test_album = cleanStr(phoneItem.netcast, "title")
+            sendText = cleanStr(phoneItem.netcast, "title")
             If bt_active = True Then
-                serialPort.Write(test_album)
+                serialPort.Write(sendText)
 
             Else
-                For x = 0 To test_album.Length - 1
-                    serialPort.Write(test_album.Substring(x, 1))
+                For x = 0 To sendText.Length - 1
+                    serialPort.Write(sendText.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
             End If
@@ -696,13 +696,13 @@ Partial Public Class Form1
 
         ElseIf receivedText = "PFR1955.REXT2" Then
 
-            test_album = cleanStr(phoneItem.title, "title")
+            sendText = cleanStr(phoneItem.title, "title")
             If bt_active = True Then
-                serialPort.Write(test_album)
+                serialPort.Write(sendText)
 
             Else
-                For x = 0 To test_album.Length - 1
-                    serialPort.Write(test_album.Substring(x, 1))
+                For x = 0 To sendText.Length - 1
+                    serialPort.Write(sendText.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
             End If
@@ -716,13 +716,13 @@ Partial Public Class Form1
 
         ElseIf receivedText = "PFR1955.REXT3" Then
 
-            test_album = cleanStr(phoneItem.file_name, "file")
+            sendText = cleanStr(phoneItem.file_name, "file")
             If bt_active = True Then
-                serialPort.Write(test_album)
+                serialPort.Write(sendText)
 
             Else
-                For x = 0 To test_album.Length - 1
-                    serialPort.Write(test_album.Substring(x, 1))
+                For x = 0 To sendText.Length - 1
+                    serialPort.Write(sendText.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
             End If
@@ -732,21 +732,21 @@ Partial Public Class Form1
             check_sync = -1
 
             lastScanDate = FixDate(phoneItem.pub_date)
-            test_album = Format(lastScanDate, "dd MMM yy") & " - "
+            sendText = Format(lastScanDate, "dd MMM yy") & " - "
 
-            serialPort.Write(test_album.Length.ToString("000"))
+            serialPort.Write(sendText.Length.ToString("000"))
             check_sync = 0
 
         ElseIf receivedText = "PFR1955.REXT4" Then
 
             lastScanDate = FixDate(phoneItem.pub_date)
-            test_album = Format(lastScanDate, "dd MMM yy") & " - "
+            sendText = Format(lastScanDate, "dd MMM yy") & " - "
             If bt_active = True Then
-                serialPort.Write(test_album)
+                serialPort.Write(sendText)
 
             Else
-                For x = 0 To test_album.Length - 1
-                    serialPort.Write(test_album.Substring(x, 1))
+                For x = 0 To sendText.Length - 1
+                    serialPort.Write(sendText.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
             End If

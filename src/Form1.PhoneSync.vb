@@ -16,7 +16,6 @@ Partial Public Class Form1
         Dim header_ar As Netcast_header
         Dim recs_ar As Netcast_items
         Dim line As StreamWriter
-        Dim pubDate As Date
         Dim deviceCount As Integer = 0
         Dim m_iTransportType As Integer = 1
         Dim d_index As Integer = 0
@@ -731,16 +730,14 @@ Partial Public Class Form1
         ElseIf receivedText = "PFR1955.NEXT4" Then
             check_sync = -1
 
-            pubDate = FixDate(phoneItem.pub_date)
-            sendText = Format(pubDate, "dd MMM yy") & " - "
+            sendText = Format(FixDate(phoneItem.pub_date), "dd MMM yy") & " - "
 
             serialPort.Write(sendText.Length.ToString("000"))
             check_sync = 0
 
         ElseIf receivedText = "PFR1955.REXT4" Then
 
-            pubDate = FixDate(phoneItem.pub_date)
-            sendText = Format(pubDate, "dd MMM yy") & " - "
+            sendText = Format(FixDate(phoneItem.pub_date), "dd MMM yy") & " - "
             If bt_active = True Then
                 serialPort.Write(sendText)
 

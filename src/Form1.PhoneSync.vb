@@ -19,7 +19,7 @@ Partial Public Class Form1
         Dim deviceCount As Integer = 0
         Dim m_iTransportType As Integer = 1
         Dim d_index As Integer = 0
-        Dim hDevice As IntPtr = IntPtr.Zero
+        Dim lpFileInfo As IntPtr = IntPtr.Zero
         Dim recs_ar_pc As New ArrayList
         Dim sendText As String = ""
         Dim check_dup As Boolean = False
@@ -834,11 +834,11 @@ Partial Public Class Form1
             If phoneItem.status.IndexOf("#SQ") > -1 Or phoneItem.status.IndexOf("#SR") > -1 Then
 
                 Try
-                    hDevice = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(CONADefinitions.CONAPI_FILE_INFO)))
-                    rc = CONAFileSystem.CONAGetFileInfo(hFS, fileID, hDevice, "\\" & phone_drive & "\" & phone_data_dir & "\" & folderID)
+                    lpFileInfo = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(CONADefinitions.CONAPI_FILE_INFO)))
+                    rc = CONAFileSystem.CONAGetFileInfo(hFS, fileID, lpFileInfo, "\\" & phone_drive & "\" & phone_data_dir & "\" & folderID)
 
-                    CONAFileSystem.CONAFreeFileInfoStructure(hDevice)
-                    Marshal.FreeHGlobal(hDevice)
+                    CONAFileSystem.CONAFreeFileInfoStructure(lpFileInfo)
+                    Marshal.FreeHGlobal(lpFileInfo)
                 Catch ex As Exception
                 End Try
 

@@ -308,8 +308,8 @@ Partial Public Class Form1
                 Exit Sub
             End Try
 
-            For Each crap In alPhone_recs
-                phoneItem = crap
+            For Each phoneRec In alPhone_recs
+                phoneItem = phoneRec
                 check_dup = False
                 For i = 0 To recs_ar_pc.Count - 1
                     recs_ar = recs_ar_pc.Item(i)
@@ -343,8 +343,8 @@ Partial Public Class Form1
 
                 line = IO.File.CreateText(path_data & new_netcasts)
 
-                For Each crap In recs_ar_pc
-                    recs_ar = crap
+                For Each pcRec In recs_ar_pc
+                    recs_ar = pcRec
 
                     If recs_ar.status.IndexOf("#SP") > -1 Then
 
@@ -353,9 +353,9 @@ Partial Public Class Form1
                         rc = CONAFileSystem.CONADeleteFolder(hFS, cleanStr(recs_ar.netcast, "file"), 0, "\\" & phone_drive & "\" & phone_data_dir)
                         rc = CONAFileSystem.CONACloseFS(hFS)
 
-                        For Each crap2 In nc_header
+                        For Each headerRec In nc_header
 
-                            header_ar = crap2
+                            header_ar = headerRec
 
                             If header_ar.title.Equals(recs_ar.netcast) AndAlso (header_ar.activity_type.IndexOf("KEEPY") > -1 Or recs_ar.status.IndexOf("#K") > -1) Then
 
@@ -761,8 +761,8 @@ Partial Public Class Form1
                 sync_current = sync_current + 1
                 lblSyncStatus.Text = "Sending " & sync_current & " of " & sync_total
 
-                For Each crap In nc_header
-                    header_ar = crap
+                For Each headerRec In nc_header
+                    header_ar = headerRec
                     If header_ar.title.Equals(phoneItem.netcast) AndAlso header_ar.activity_type.IndexOf("KEEPY") > -1 Then
                         phoneItem.status = "#P0#SX#K"
                     End If
@@ -1152,8 +1152,8 @@ Partial Public Class Form1
 
                     line = IO.File.CreateText(path_data & new_netcasts)
 
-                    For Each crap In recs_ar_pc
-                        recs_ar = crap
+                    For Each pcRec In recs_ar_pc
+                        recs_ar = pcRec
                         If recs_ar.netcast.Equals(phoneItem.netcast) And recs_ar.title.Equals(phoneItem.title) And recs_ar.file_name.Equals(phoneItem.file_name) Then
 
                             line.WriteLine(phoneItem.netcast)

@@ -365,26 +365,26 @@ Partial Public Class Form1
 
                                 ' Get rid of illegal characters for file names and directory paths. 
                                 Const illegalStuff2 As String = "[\n\x5c\x2f\x3a\x2a\x3f\x22\x3c\x3e\x7c]"
-                                Dim da1 As String = ""
-                                Dim da2 As String = ""
-                                da1 = System.Text.RegularExpressions.Regex.Replace(recs_ar.title, illegalStuff2, "")
-                                If da1.Length > 80 Then
-                                    da1 = da1.Substring(0, 80)
+                                Dim keepName As String = ""
+                                Dim keepBase As String = ""
+                                keepName = System.Text.RegularExpressions.Regex.Replace(recs_ar.title, illegalStuff2, "")
+                                If keepName.Length > 80 Then
+                                    keepName = keepName.Substring(0, 80)
                                 End If
-                                da1 = Replace(da1, " ", "_")
-                                da2 = da1
+                                keepName = Replace(keepName, " ", "_")
+                                keepBase = keepName
 
 
-                                If IO.File.Exists(path_keep & header_ar.title & "\" & da1 & ".mp3") = True Then
-                                    da1 = da1.Substring(0, Math.Min(30, da1.Length)) & "_" & Now()
-                                    da1 = System.Text.RegularExpressions.Regex.Replace(da1, illegalStuff2, "")
-                                    da1 = da1 & ".mp3"
+                                If IO.File.Exists(path_keep & header_ar.title & "\" & keepName & ".mp3") = True Then
+                                    keepName = keepName.Substring(0, Math.Min(30, keepName.Length)) & "_" & Now()
+                                    keepName = System.Text.RegularExpressions.Regex.Replace(keepName, illegalStuff2, "")
+                                    keepName = keepName & ".mp3"
                                 Else
-                                    da1 = da2 & ".mp3"
+                                    keepName = keepBase & ".mp3"
                                 End If
 
                                 Try
-                                    System.IO.File.Copy(path_netcasts & recs_ar.netcast & "\" & recs_ar.file_name, path_keep & recs_ar.netcast & "\" & da1, True)
+                                    System.IO.File.Copy(path_netcasts & recs_ar.netcast & "\" & recs_ar.file_name, path_keep & recs_ar.netcast & "\" & keepName, True)
                                 Catch ex As Exception
                                     MsgBox("Warning! Unable to copy keep file to keep directory", vbExclamation)
                                 End Try

@@ -15,7 +15,7 @@ Partial Public Class Form1
         Dim fFolderInfo As CONADefinitions.CONAPI_FOLDER_INFO2
         Dim header_ar As Netcast_header
         Dim recs_ar As Netcast_items
-        Dim line As StreamWriter
+        Dim newWriter As StreamWriter
         Dim deviceCount As Integer = 0
         Dim m_iTransportType As Integer = 1
         Dim d_index As Integer = 0
@@ -239,7 +239,7 @@ Partial Public Class Form1
             check_sync = -1
 
             Dim sr As StreamReader
-            Dim line2 As StreamWriter
+            Dim oldWriter As StreamWriter
 
             Try
 
@@ -341,7 +341,7 @@ Partial Public Class Form1
 
             Try
 
-                line = IO.File.CreateText(path_data & new_netcasts)
+                newWriter = IO.File.CreateText(path_data & new_netcasts)
 
                 For Each pcRec In recs_ar_pc
                     recs_ar = pcRec
@@ -397,31 +397,31 @@ Partial Public Class Form1
                         Catch ex As Exception
                         End Try
 
-                        line2 = File.AppendText(path_data & old_netcasts)
-                        line2.WriteLine(recs_ar.netcast)
-                        line2.WriteLine(recs_ar.title)
-                        line2.WriteLine(recs_ar.file_name)
-                        line2.Close()
+                        oldWriter = File.AppendText(path_data & old_netcasts)
+                        oldWriter.WriteLine(recs_ar.netcast)
+                        oldWriter.WriteLine(recs_ar.title)
+                        oldWriter.WriteLine(recs_ar.file_name)
+                        oldWriter.Close()
 
                     Else
                         If System.IO.File.Exists(path_netcasts & recs_ar.netcast & "\" & recs_ar.file_name) = False AndAlso recs_ar.status.IndexOf("#SX") > -1 Then
                             recs_ar.status = Replace(recs_ar.status, "#SX", "#SF01")
                         End If
-                        line.WriteLine(recs_ar.netcast)
-                        line.WriteLine(recs_ar.title)
-                        line.WriteLine(recs_ar.file_name)
-                        line.WriteLine(recs_ar.pub_date)
-                        line.WriteLine(recs_ar.status)
-                        line.WriteLine(recs_ar.duration)
+                        newWriter.WriteLine(recs_ar.netcast)
+                        newWriter.WriteLine(recs_ar.title)
+                        newWriter.WriteLine(recs_ar.file_name)
+                        newWriter.WriteLine(recs_ar.pub_date)
+                        newWriter.WriteLine(recs_ar.status)
+                        newWriter.WriteLine(recs_ar.duration)
                     End If
                 Next
 
-                line.Close()
+                newWriter.Close()
 
             Catch ex As Exception
 
                 Try
-                    If line IsNot Nothing Then line.Close()
+                    If newWriter IsNot Nothing Then newWriter.Close()
                 Catch
                 End Try
                 serialPort.Write("PFR1955.SYNCX")
@@ -1150,34 +1150,34 @@ Partial Public Class Form1
 
                 Try
 
-                    line = IO.File.CreateText(path_data & new_netcasts)
+                    newWriter = IO.File.CreateText(path_data & new_netcasts)
 
                     For Each pcRec In recs_ar_pc
                         recs_ar = pcRec
                         If recs_ar.netcast.Equals(phoneItem.netcast) And recs_ar.title.Equals(phoneItem.title) And recs_ar.file_name.Equals(phoneItem.file_name) Then
 
-                            line.WriteLine(phoneItem.netcast)
-                            line.WriteLine(phoneItem.title)
-                            line.WriteLine(phoneItem.file_name)
-                            line.WriteLine(phoneItem.pub_date)
-                            line.WriteLine(phoneItem.status)
-                            line.WriteLine(phoneItem.duration)
+                            newWriter.WriteLine(phoneItem.netcast)
+                            newWriter.WriteLine(phoneItem.title)
+                            newWriter.WriteLine(phoneItem.file_name)
+                            newWriter.WriteLine(phoneItem.pub_date)
+                            newWriter.WriteLine(phoneItem.status)
+                            newWriter.WriteLine(phoneItem.duration)
                             check_dup = True
 
                         Else
-                            line.WriteLine(recs_ar.netcast)
-                            line.WriteLine(recs_ar.title)
-                            line.WriteLine(recs_ar.file_name)
-                            line.WriteLine(recs_ar.pub_date)
-                            line.WriteLine(recs_ar.status)
-                            line.WriteLine(recs_ar.duration)
+                            newWriter.WriteLine(recs_ar.netcast)
+                            newWriter.WriteLine(recs_ar.title)
+                            newWriter.WriteLine(recs_ar.file_name)
+                            newWriter.WriteLine(recs_ar.pub_date)
+                            newWriter.WriteLine(recs_ar.status)
+                            newWriter.WriteLine(recs_ar.duration)
                         End If
                     Next
-                    line.Close()
+                    newWriter.Close()
 
                 Catch ex As Exception
                     Try
-                        If line IsNot Nothing Then line.Close()
+                        If newWriter IsNot Nothing Then newWriter.Close()
                     Catch
                     End Try
 

@@ -78,7 +78,7 @@ Partial Public Class Form1
 
                 rc = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
 
-                If rc = 0 Then
+                If rc = CONA_OK Then
                     serialPort.Write("PFR1955.INIT1")
                 Else
                     serialPort.Write("PFR1955.INITX")
@@ -844,7 +844,7 @@ Partial Public Class Form1
 
                 sleep_do(200)
 
-                If rc <> 0 Then
+                If rc <> CONA_OK Then
 
                     m_iRet = CONAFileSystem.CONACloseFS(hFS)
                     m_iRet = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
@@ -925,7 +925,7 @@ Partial Public Class Form1
                     rc = CONAFileSystem.CONACreateFolder(hFS, phone_data_dir, "\\" & phone_drive)
                     rc = CONAFileSystem.CONACreateFolder(hFS, folderID, "\\" & phone_drive & "\" & phone_data_dir)
 
-                    rc = -1
+                    rc = ECONA_FAILED
 
                     If IO.File.Exists(path_netcasts & phoneItem.netcast & "\" & phoneItem.file_name) = True Then
 
@@ -936,7 +936,7 @@ Partial Public Class Form1
                         Catch
                         End Try
 
-                        If rc <> 0 Then
+                        If rc <> CONA_OK Then
                             If sync_canx > 0 Then
                                 serialPort.Write("PFR1955.FILEC")
                                 closeComm()
@@ -1056,7 +1056,7 @@ Partial Public Class Form1
                 rc = CONAFileSystem.CONACreateFolder(hFS, phone_data_dir, "\\" & phone_drive)
                 rc = CONAFileSystem.CONACreateFolder(hFS, folderID, "\\" & phone_drive & "\" & phone_data_dir)
 
-                rc = -1
+                rc = ECONA_FAILED
 
                 If IO.File.Exists(path_netcasts & phoneItem.netcast & "\" & phoneItem.file_name) = True Then
 
@@ -1067,7 +1067,7 @@ Partial Public Class Form1
                     Catch
                     End Try
 
-                    If rc <> 0 Then
+                    If rc <> CONA_OK Then
                         If sync_canx > 0 Then
                             serialPort.Write("PFR1955.FILEC")
                             closeComm()

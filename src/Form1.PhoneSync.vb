@@ -17,7 +17,7 @@ Partial Public Class Form1
         Dim recs_ar As Netcast_items
         Dim newWriter As StreamWriter
         Dim deviceCount As Integer = 0
-        Dim m_iTransportType As Integer = 1
+        Dim transportType As Integer = 1
         Dim d_index As Integer = 0
         Dim lpFileInfo As IntPtr = IntPtr.Zero
         Dim recs_ar_pc As New ArrayList
@@ -27,9 +27,9 @@ Partial Public Class Form1
         Dim content As CONADefinitions.CONAPI_FOLDER_CONTENT
         Dim lpContent As IntPtr = IntPtr.Zero
         Dim rc As Integer
-        Dim m_iRet As Integer
+        Dim ret As Integer
         Dim deviceID As Integer
-        Dim m_lpCurrentDevice As Long
+        Dim lpCurrentDevice As Long
         Dim pDevice As IntPtr
         Dim curDevice As CONADefinitions.CONAPI_DEVICE
         Dim fi As FileInfo
@@ -54,13 +54,13 @@ Partial Public Class Form1
             sleep_do(5)
 
             Try
-                m_iRet = ConnAPI.CONAInitialize(11, "Nokia", Nothing)
-                m_iRet = CONADeviceManagement.CONAOpenDM(m_hDMHandle)
+                ret = ConnAPI.CONAInitialize(11, "Nokia", Nothing)
+                ret = CONADeviceManagement.CONAOpenDM(m_hDMHandle)
                 Do While deviceCount = 0
-                    m_iRet = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, deviceCount)
+                    ret = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, deviceCount)
                     System.Threading.Thread.Sleep(1000)
                 Loop
-                m_iRet = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, deviceCount)
+                ret = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, deviceCount)
 
                 If deviceCount > 1 Then
                     MsgBox("Warning! There is more than one Nokia device connected to Nokia PC Suite. Please disconnect the additional device(s) and retry.", vbExclamation)
@@ -70,13 +70,13 @@ Partial Public Class Form1
                 End If
 
                 buffer = Marshal.AllocHGlobal(1 * Marshal.SizeOf(GetType(CONADefinitions.CONAPI_DEVICE)))
-                m_iRet = CONADeviceManagement.CONAGetDevices(m_hDMHandle, 1, buffer)
-                m_lpCurrentDevice = buffer.ToInt64 + 0 * Marshal.SizeOf(GetType(CONADefinitions.CONAPI_DEVICE))
-                pDevice = CType(m_lpCurrentDevice, IntPtr)
+                ret = CONADeviceManagement.CONAGetDevices(m_hDMHandle, 1, buffer)
+                lpCurrentDevice = buffer.ToInt64 + 0 * Marshal.SizeOf(GetType(CONADefinitions.CONAPI_DEVICE))
+                pDevice = CType(lpCurrentDevice, IntPtr)
                 curDevice = CType(Marshal.PtrToStructure(pDevice, GetType(CONADefinitions.CONAPI_DEVICE)), CONADefinitions.CONAPI_DEVICE)
                 serialNumber = curDevice.pstrSerialNumber
 
-                rc = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+                rc = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
 
                 If rc = CONA_OK Then
                     serialPort.Write("PFR1955.INIT1")
@@ -325,7 +325,7 @@ Partial Public Class Form1
                 Next
                 If check_dup = False Then
                     Try
-                        rc = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+                        rc = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
                         rc = CONAFileSystem.CONADeleteFile(hFS, cleanStr(phoneItem.file_name, "file"), "\\" & phone_drive & "\" & phone_data_dir & "\" & cleanStr(phoneItem.netcast, "file"))
                         rc = CONAFileSystem.CONADeleteFolder(hFS, cleanStr(phoneItem.netcast, "file"), 0, "\\" & phone_drive & "\" & phone_data_dir)
                         rc = CONAFileSystem.CONACloseFS(hFS)
@@ -348,7 +348,7 @@ Partial Public Class Form1
 
                     If recs_ar.status.IndexOf("#SP") > -1 Then
 
-                        rc = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+                        rc = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
                         rc = CONAFileSystem.CONADeleteFile(hFS, cleanStr(recs_ar.file_name, "file"), "\\" & phone_drive & "\" & phone_data_dir & "\" & cleanStr(recs_ar.netcast, "file"))
                         rc = CONAFileSystem.CONADeleteFolder(hFS, cleanStr(recs_ar.netcast, "file"), 0, "\\" & phone_drive & "\" & phone_data_dir)
                         rc = CONAFileSystem.CONACloseFS(hFS)
@@ -829,7 +829,7 @@ Partial Public Class Form1
                 Exit Sub
             End If
 
-            rc = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+            rc = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
 
             If phoneItem.status.IndexOf("#SQ") > -1 Or phoneItem.status.IndexOf("#SR") > -1 Then
 
@@ -846,8 +846,8 @@ Partial Public Class Form1
 
                 If rc <> CONA_OK Then
 
-                    m_iRet = CONAFileSystem.CONACloseFS(hFS)
-                    m_iRet = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+                    ret = CONAFileSystem.CONACloseFS(hFS)
+                    ret = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
 
                     Try
 
@@ -857,7 +857,7 @@ Partial Public Class Form1
                         content.iSize = Marshal.SizeOf(GetType(CONADefinitions.CONAPI_FOLDER_CONTENT))
                         Marshal.StructureToPtr(content, lpContent, True)
 
-                        m_iRet = CONAFileSystem.CONAGetFolderInfo(hFS, 1, phone_drive, "\\", lpContent, Nothing)
+                        ret = CONAFileSystem.CONAGetFolderInfo(hFS, 1, phone_drive, "\\", lpContent, Nothing)
                         content = CType(Marshal.PtrToStructure(lpContent, GetType(CONADefinitions.CONAPI_FOLDER_CONTENT)), CONADefinitions.CONAPI_FOLDER_CONTENT)
                         fFolderInfo = CType(Marshal.PtrToStructure(content.pFolderInfo, GetType(CONADefinitions.CONAPI_FOLDER_INFO2)), CONADefinitions.CONAPI_FOLDER_INFO2)
 
@@ -981,8 +981,8 @@ Partial Public Class Form1
             If phoneItem.status.IndexOf("#SX") > -1 Then
 
                 Try
-                    m_iRet = CONAFileSystem.CONACloseFS(hFS)
-                    m_iRet = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+                    ret = CONAFileSystem.CONACloseFS(hFS)
+                    ret = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
 
                     fi = New IO.FileInfo(path_netcasts & phoneItem.netcast & "\" & phoneItem.file_name)
 
@@ -990,7 +990,7 @@ Partial Public Class Form1
                     content.iSize = Marshal.SizeOf(GetType(CONADefinitions.CONAPI_FOLDER_CONTENT))
                     Marshal.StructureToPtr(content, lpContent, True)
 
-                    m_iRet = CONAFileSystem.CONAGetFolderInfo(hFS, 1, phone_drive, "\\", lpContent, Nothing)
+                    ret = CONAFileSystem.CONAGetFolderInfo(hFS, 1, phone_drive, "\\", lpContent, Nothing)
                     content = CType(Marshal.PtrToStructure(lpContent, GetType(CONADefinitions.CONAPI_FOLDER_CONTENT)), CONADefinitions.CONAPI_FOLDER_CONTENT)
                     fFolderInfo = CType(Marshal.PtrToStructure(content.pFolderInfo, GetType(CONADefinitions.CONAPI_FOLDER_INFO2)), CONADefinitions.CONAPI_FOLDER_INFO2)
 

@@ -570,9 +570,7 @@ Partial Public Class Form1
                 lock_new_nc = False
 
             Else
-                Dim netcast_new_size As System.IO.FileInfo = New System.IO.FileInfo(path_data & new_netcasts)
-
-                If netcast_new_size.Length > 0 Then
+                If New System.IO.FileInfo(path_data & new_netcasts).Length > 0 Then
 
                     Try
 

@@ -7,16 +7,12 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub Timer_connect_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer_connect.Tick
 
-        Dim prt, tmp As String
-        Dim i, tmp1 As Integer
-        Dim ret As Object
+        Dim prt As String
+        Dim i As Integer
 
         Dim retb As Boolean
 
         prt = ""
-        tmp = ""
-        tmp1 = 0
-        ret = 0
         retb = False
 
         ' A check_sync of -1 means the link-loss counter is not running. It restarts at 0 only
@@ -118,7 +114,6 @@ Partial Public Class Form1
                     End With
                     serialPort.Open()
                     'extra check
-                    tmp1 = serialPort.WriteTimeout
                     ' A short write timeout with up to 8 attempts keeps a stalled Bluetooth port
                     ' from blocking the tick.
                     serialPort.WriteTimeout = 100

@@ -10,10 +10,10 @@ Partial Public Class Form1
         Dim prt As String
         Dim i As Integer
 
-        Dim retb As Boolean
+        Dim pingSent As Boolean
 
         prt = ""
-        retb = False
+        pingSent = False
 
         ' A check_sync of -1 means the link-loss counter is not running. It restarts at 0 only
         ' when a probe succeeds.
@@ -119,17 +119,17 @@ Partial Public Class Form1
                     serialPort.WriteTimeout = 100
                     serialPort.RtsEnable = True
                     i = 0
-                    While retb = False And i < 8
+                    While pingSent = False And i < 8
                         Try
                             serialPort.Write("PFR1955.PINGA")
-                            retb = True
+                            pingSent = True
                         Catch ex As Exception
                         End Try
                         sleep_do(1)
                         i = i + 1
                     End While
 
-                    If retb = False Then
+                    If pingSent = False Then
                         Try
                             serialPort.DiscardOutBuffer()
                             serialPort.Close()

@@ -7,17 +7,13 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub Timer_connect_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer_connect.Tick
 
-        Dim prt, tmp As String
-        Dim i, tmp1 As Integer
-        Dim ret As Object
+        Dim prt As String
+        Dim i As Integer
 
-        Dim retb As Boolean
+        Dim pingSent As Boolean
 
         prt = ""
-        tmp = ""
-        tmp1 = 0
-        ret = 0
-        retb = False
+        pingSent = False
 
         ' A check_sync of -1 means the link-loss counter is not running. It restarts at 0 only
         ' when a probe succeeds.
@@ -118,23 +114,22 @@ Partial Public Class Form1
                     End With
                     serialPort.Open()
                     'extra check
-                    tmp1 = serialPort.WriteTimeout
                     ' A short write timeout with up to 8 attempts keeps a stalled Bluetooth port
                     ' from blocking the tick.
                     serialPort.WriteTimeout = 100
                     serialPort.RtsEnable = True
                     i = 0
-                    While retb = False And i < 8
+                    While pingSent = False And i < 8
                         Try
                             serialPort.Write("PFR1955.PINGA")
-                            retb = True
+                            pingSent = True
                         Catch ex As Exception
                         End Try
                         sleep_do(1)
                         i = i + 1
                     End While
 
-                    If retb = False Then
+                    If pingSent = False Then
                         Try
                             serialPort.DiscardOutBuffer()
                             serialPort.Close()

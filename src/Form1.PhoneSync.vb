@@ -15,22 +15,21 @@ Partial Public Class Form1
         Dim fFolderInfo As CONADefinitions.CONAPI_FOLDER_INFO2
         Dim header_ar As Netcast_header
         Dim recs_ar As Netcast_items
-        Dim line As StreamWriter
-        Dim lastScanDate As Date
-        Dim class_count As Integer = 0
-        Dim m_iTransportType As Integer = 1
+        Dim newWriter As StreamWriter
+        Dim deviceCount As Integer = 0
+        Dim transportType As Integer = 1
         Dim d_index As Integer = 0
-        Dim hDevice As IntPtr = IntPtr.Zero
+        Dim lpFileInfo As IntPtr = IntPtr.Zero
         Dim recs_ar_pc As New ArrayList
-        Dim test_album As String = ""
+        Dim sendText As String = ""
         Dim check_dup As Boolean = False
         Dim count As Integer = 0
         Dim content As CONADefinitions.CONAPI_FOLDER_CONTENT
         Dim lpContent As IntPtr = IntPtr.Zero
         Dim rc As Integer
-        Dim m_iRet As Integer
+        Dim ret As Integer
         Dim deviceID As Integer
-        Dim m_lpCurrentDevice As Long
+        Dim lpCurrentDevice As Long
         Dim pDevice As IntPtr
         Dim curDevice As CONADefinitions.CONAPI_DEVICE
         Dim fi As FileInfo
@@ -55,15 +54,15 @@ Partial Public Class Form1
             sleep_do(5)
 
             Try
-                m_iRet = ConnAPI.CONAInitialize(11, "Nokia", Nothing)
-                m_iRet = CONADeviceManagement.CONAOpenDM(m_hDMHandle)
-                Do While class_count = 0
-                    m_iRet = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, class_count)
+                ret = ConnAPI.CONAInitialize(11, "Nokia", Nothing)
+                ret = CONADeviceManagement.CONAOpenDM(m_hDMHandle)
+                Do While deviceCount = 0
+                    ret = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, deviceCount)
                     System.Threading.Thread.Sleep(1000)
                 Loop
-                m_iRet = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, class_count)
+                ret = CONADeviceManagement.CONAGetDeviceCount(m_hDMHandle, deviceCount)
 
-                If class_count > 1 Then
+                If deviceCount > 1 Then
                     MsgBox("Warning! There is more than one Nokia device connected to Nokia PC Suite. Please disconnect the additional device(s) and retry.", vbExclamation)
                     closeComm()
                     lblSyncStatus.Text = ""
@@ -71,15 +70,15 @@ Partial Public Class Form1
                 End If
 
                 buffer = Marshal.AllocHGlobal(1 * Marshal.SizeOf(GetType(CONADefinitions.CONAPI_DEVICE)))
-                m_iRet = CONADeviceManagement.CONAGetDevices(m_hDMHandle, 1, buffer)
-                m_lpCurrentDevice = buffer.ToInt64 + 0 * Marshal.SizeOf(GetType(CONADefinitions.CONAPI_DEVICE))
-                pDevice = CType(m_lpCurrentDevice, IntPtr)
+                ret = CONADeviceManagement.CONAGetDevices(m_hDMHandle, 1, buffer)
+                lpCurrentDevice = buffer.ToInt64 + 0 * Marshal.SizeOf(GetType(CONADefinitions.CONAPI_DEVICE))
+                pDevice = CType(lpCurrentDevice, IntPtr)
                 curDevice = CType(Marshal.PtrToStructure(pDevice, GetType(CONADefinitions.CONAPI_DEVICE)), CONADefinitions.CONAPI_DEVICE)
                 serialNumber = curDevice.pstrSerialNumber
 
-                rc = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+                rc = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
 
-                If rc = 0 Then
+                If rc = CONA_OK Then
                     serialPort.Write("PFR1955.INIT1")
                 Else
                     serialPort.Write("PFR1955.INITX")
@@ -240,7 +239,7 @@ Partial Public Class Form1
             check_sync = -1
 
             Dim sr As StreamReader
-            Dim line2 As StreamWriter
+            Dim oldWriter As StreamWriter
 
             Try
 
@@ -309,8 +308,8 @@ Partial Public Class Form1
                 Exit Sub
             End Try
 
-            For Each crap In alPhone_recs
-                phoneItem = crap
+            For Each phoneRec In alPhone_recs
+                phoneItem = phoneRec
                 check_dup = False
                 For i = 0 To recs_ar_pc.Count - 1
                     recs_ar = recs_ar_pc.Item(i)
@@ -326,7 +325,7 @@ Partial Public Class Form1
                 Next
                 If check_dup = False Then
                     Try
-                        rc = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+                        rc = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
                         rc = CONAFileSystem.CONADeleteFile(hFS, cleanStr(phoneItem.file_name, "file"), "\\" & phone_drive & "\" & phone_data_dir & "\" & cleanStr(phoneItem.netcast, "file"))
                         rc = CONAFileSystem.CONADeleteFolder(hFS, cleanStr(phoneItem.netcast, "file"), 0, "\\" & phone_drive & "\" & phone_data_dir)
                         rc = CONAFileSystem.CONACloseFS(hFS)
@@ -342,21 +341,21 @@ Partial Public Class Form1
 
             Try
 
-                line = IO.File.CreateText(path_data & new_netcasts)
+                newWriter = IO.File.CreateText(path_data & new_netcasts)
 
-                For Each crap In recs_ar_pc
-                    recs_ar = crap
+                For Each pcRec In recs_ar_pc
+                    recs_ar = pcRec
 
                     If recs_ar.status.IndexOf("#SP") > -1 Then
 
-                        rc = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+                        rc = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
                         rc = CONAFileSystem.CONADeleteFile(hFS, cleanStr(recs_ar.file_name, "file"), "\\" & phone_drive & "\" & phone_data_dir & "\" & cleanStr(recs_ar.netcast, "file"))
                         rc = CONAFileSystem.CONADeleteFolder(hFS, cleanStr(recs_ar.netcast, "file"), 0, "\\" & phone_drive & "\" & phone_data_dir)
                         rc = CONAFileSystem.CONACloseFS(hFS)
 
-                        For Each crap2 In nc_header
+                        For Each headerRec In nc_header
 
-                            header_ar = crap2
+                            header_ar = headerRec
 
                             If header_ar.title.Equals(recs_ar.netcast) AndAlso (header_ar.activity_type.IndexOf("KEEPY") > -1 Or recs_ar.status.IndexOf("#K") > -1) Then
 
@@ -366,26 +365,26 @@ Partial Public Class Form1
 
                                 ' Get rid of illegal characters for file names and directory paths. 
                                 Const illegalStuff2 As String = "[\n\x5c\x2f\x3a\x2a\x3f\x22\x3c\x3e\x7c]"
-                                Dim da1 As String = ""
-                                Dim da2 As String = ""
-                                da1 = System.Text.RegularExpressions.Regex.Replace(recs_ar.title, illegalStuff2, "")
-                                If da1.Length > 80 Then
-                                    da1 = da1.Substring(0, 80)
+                                Dim keepName As String = ""
+                                Dim keepBase As String = ""
+                                keepName = System.Text.RegularExpressions.Regex.Replace(recs_ar.title, illegalStuff2, "")
+                                If keepName.Length > 80 Then
+                                    keepName = keepName.Substring(0, 80)
                                 End If
-                                da1 = Replace(da1, " ", "_")
-                                da2 = da1
+                                keepName = Replace(keepName, " ", "_")
+                                keepBase = keepName
 
 
-                                If IO.File.Exists(path_keep & header_ar.title & "\" & da1 & ".mp3") = True Then
-                                    da1 = da1.Substring(0, Math.Min(30, da1.Length)) & "_" & Now()
-                                    da1 = System.Text.RegularExpressions.Regex.Replace(da1, illegalStuff2, "")
-                                    da1 = da1 & ".mp3"
+                                If IO.File.Exists(path_keep & header_ar.title & "\" & keepName & ".mp3") = True Then
+                                    keepName = keepName.Substring(0, Math.Min(30, keepName.Length)) & "_" & Now()
+                                    keepName = System.Text.RegularExpressions.Regex.Replace(keepName, illegalStuff2, "")
+                                    keepName = keepName & ".mp3"
                                 Else
-                                    da1 = da2 & ".mp3"
+                                    keepName = keepBase & ".mp3"
                                 End If
 
                                 Try
-                                    System.IO.File.Copy(path_netcasts & recs_ar.netcast & "\" & recs_ar.file_name, path_keep & recs_ar.netcast & "\" & da1, True)
+                                    System.IO.File.Copy(path_netcasts & recs_ar.netcast & "\" & recs_ar.file_name, path_keep & recs_ar.netcast & "\" & keepName, True)
                                 Catch ex As Exception
                                     MsgBox("Warning! Unable to copy keep file to keep directory", vbExclamation)
                                 End Try
@@ -398,31 +397,31 @@ Partial Public Class Form1
                         Catch ex As Exception
                         End Try
 
-                        line2 = File.AppendText(path_data & old_netcasts)
-                        line2.WriteLine(recs_ar.netcast)
-                        line2.WriteLine(recs_ar.title)
-                        line2.WriteLine(recs_ar.file_name)
-                        line2.Close()
+                        oldWriter = File.AppendText(path_data & old_netcasts)
+                        oldWriter.WriteLine(recs_ar.netcast)
+                        oldWriter.WriteLine(recs_ar.title)
+                        oldWriter.WriteLine(recs_ar.file_name)
+                        oldWriter.Close()
 
                     Else
                         If System.IO.File.Exists(path_netcasts & recs_ar.netcast & "\" & recs_ar.file_name) = False AndAlso recs_ar.status.IndexOf("#SX") > -1 Then
                             recs_ar.status = Replace(recs_ar.status, "#SX", "#SF01")
                         End If
-                        line.WriteLine(recs_ar.netcast)
-                        line.WriteLine(recs_ar.title)
-                        line.WriteLine(recs_ar.file_name)
-                        line.WriteLine(recs_ar.pub_date)
-                        line.WriteLine(recs_ar.status)
-                        line.WriteLine(recs_ar.duration)
+                        newWriter.WriteLine(recs_ar.netcast)
+                        newWriter.WriteLine(recs_ar.title)
+                        newWriter.WriteLine(recs_ar.file_name)
+                        newWriter.WriteLine(recs_ar.pub_date)
+                        newWriter.WriteLine(recs_ar.status)
+                        newWriter.WriteLine(recs_ar.duration)
                     End If
                 Next
 
-                line.Close()
+                newWriter.Close()
 
             Catch ex As Exception
 
                 Try
-                    If line IsNot Nothing Then line.Close()
+                    If newWriter IsNot Nothing Then newWriter.Close()
                 Catch
                 End Try
                 serialPort.Write("PFR1955.SYNCX")
@@ -571,9 +570,7 @@ Partial Public Class Form1
                 lock_new_nc = False
 
             Else
-                Dim netcast_new_size As System.IO.FileInfo = New System.IO.FileInfo(path_data & new_netcasts)
-
-                If netcast_new_size.Length > 0 Then
+                If New System.IO.FileInfo(path_data & new_netcasts).Length > 0 Then
 
                     Try
 
@@ -675,13 +672,13 @@ Partial Public Class Form1
 
         ElseIf receivedText.Equals("PFR1955.REXT1") = True Then
 
-            test_album = cleanStr(phoneItem.netcast, "title")
+            sendText = cleanStr(phoneItem.netcast, "title")
             If bt_active = True Then
-                serialPort.Write(test_album)
+                serialPort.Write(sendText)
 
             Else
-                For x = 0 To test_album.Length - 1
-                    serialPort.Write(test_album.Substring(x, 1))
+                For x = 0 To sendText.Length - 1
+                    serialPort.Write(sendText.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
             End If
@@ -696,13 +693,13 @@ Partial Public Class Form1
 
         ElseIf receivedText = "PFR1955.REXT2" Then
 
-            test_album = cleanStr(phoneItem.title, "title")
+            sendText = cleanStr(phoneItem.title, "title")
             If bt_active = True Then
-                serialPort.Write(test_album)
+                serialPort.Write(sendText)
 
             Else
-                For x = 0 To test_album.Length - 1
-                    serialPort.Write(test_album.Substring(x, 1))
+                For x = 0 To sendText.Length - 1
+                    serialPort.Write(sendText.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
             End If
@@ -716,13 +713,13 @@ Partial Public Class Form1
 
         ElseIf receivedText = "PFR1955.REXT3" Then
 
-            test_album = cleanStr(phoneItem.file_name, "file")
+            sendText = cleanStr(phoneItem.file_name, "file")
             If bt_active = True Then
-                serialPort.Write(test_album)
+                serialPort.Write(sendText)
 
             Else
-                For x = 0 To test_album.Length - 1
-                    serialPort.Write(test_album.Substring(x, 1))
+                For x = 0 To sendText.Length - 1
+                    serialPort.Write(sendText.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
             End If
@@ -731,22 +728,20 @@ Partial Public Class Form1
         ElseIf receivedText = "PFR1955.NEXT4" Then
             check_sync = -1
 
-            lastScanDate = FixDate(phoneItem.pub_date)
-            test_album = Format(lastScanDate, "dd MMM yy") & " - "
+            sendText = Format(FixDate(phoneItem.pub_date), "dd MMM yy") & " - "
 
-            serialPort.Write(test_album.Length.ToString("000"))
+            serialPort.Write(sendText.Length.ToString("000"))
             check_sync = 0
 
         ElseIf receivedText = "PFR1955.REXT4" Then
 
-            lastScanDate = FixDate(phoneItem.pub_date)
-            test_album = Format(lastScanDate, "dd MMM yy") & " - "
+            sendText = Format(FixDate(phoneItem.pub_date), "dd MMM yy") & " - "
             If bt_active = True Then
-                serialPort.Write(test_album)
+                serialPort.Write(sendText)
 
             Else
-                For x = 0 To test_album.Length - 1
-                    serialPort.Write(test_album.Substring(x, 1))
+                For x = 0 To sendText.Length - 1
+                    serialPort.Write(sendText.Substring(x, 1))
                     System.Windows.Forms.Application.DoEvents()
                 Next
             End If
@@ -764,8 +759,8 @@ Partial Public Class Form1
                 sync_current = sync_current + 1
                 lblSyncStatus.Text = "Sending " & sync_current & " of " & sync_total
 
-                For Each crap In nc_header
-                    header_ar = crap
+                For Each headerRec In nc_header
+                    header_ar = headerRec
                     If header_ar.title.Equals(phoneItem.netcast) AndAlso header_ar.activity_type.IndexOf("KEEPY") > -1 Then
                         phoneItem.status = "#P0#SX#K"
                     End If
@@ -832,25 +827,25 @@ Partial Public Class Form1
                 Exit Sub
             End If
 
-            rc = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+            rc = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
 
             If phoneItem.status.IndexOf("#SQ") > -1 Or phoneItem.status.IndexOf("#SR") > -1 Then
 
                 Try
-                    hDevice = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(CONADefinitions.CONAPI_FILE_INFO)))
-                    rc = CONAFileSystem.CONAGetFileInfo(hFS, fileID, hDevice, "\\" & phone_drive & "\" & phone_data_dir & "\" & folderID)
+                    lpFileInfo = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(CONADefinitions.CONAPI_FILE_INFO)))
+                    rc = CONAFileSystem.CONAGetFileInfo(hFS, fileID, lpFileInfo, "\\" & phone_drive & "\" & phone_data_dir & "\" & folderID)
 
-                    CONAFileSystem.CONAFreeFileInfoStructure(hDevice)
-                    Marshal.FreeHGlobal(hDevice)
+                    CONAFileSystem.CONAFreeFileInfoStructure(lpFileInfo)
+                    Marshal.FreeHGlobal(lpFileInfo)
                 Catch ex As Exception
                 End Try
 
                 sleep_do(200)
 
-                If rc <> 0 Then
+                If rc <> CONA_OK Then
 
-                    m_iRet = CONAFileSystem.CONACloseFS(hFS)
-                    m_iRet = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+                    ret = CONAFileSystem.CONACloseFS(hFS)
+                    ret = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
 
                     Try
 
@@ -860,7 +855,7 @@ Partial Public Class Form1
                         content.iSize = Marshal.SizeOf(GetType(CONADefinitions.CONAPI_FOLDER_CONTENT))
                         Marshal.StructureToPtr(content, lpContent, True)
 
-                        m_iRet = CONAFileSystem.CONAGetFolderInfo(hFS, 1, phone_drive, "\\", lpContent, Nothing)
+                        ret = CONAFileSystem.CONAGetFolderInfo(hFS, 1, phone_drive, "\\", lpContent, Nothing)
                         content = CType(Marshal.PtrToStructure(lpContent, GetType(CONADefinitions.CONAPI_FOLDER_CONTENT)), CONADefinitions.CONAPI_FOLDER_CONTENT)
                         fFolderInfo = CType(Marshal.PtrToStructure(content.pFolderInfo, GetType(CONADefinitions.CONAPI_FOLDER_INFO2)), CONADefinitions.CONAPI_FOLDER_INFO2)
 
@@ -928,7 +923,7 @@ Partial Public Class Form1
                     rc = CONAFileSystem.CONACreateFolder(hFS, phone_data_dir, "\\" & phone_drive)
                     rc = CONAFileSystem.CONACreateFolder(hFS, folderID, "\\" & phone_drive & "\" & phone_data_dir)
 
-                    rc = -1
+                    rc = ECONA_FAILED
 
                     If IO.File.Exists(path_netcasts & phoneItem.netcast & "\" & phoneItem.file_name) = True Then
 
@@ -939,7 +934,7 @@ Partial Public Class Form1
                         Catch
                         End Try
 
-                        If rc <> 0 Then
+                        If rc <> CONA_OK Then
                             If sync_canx > 0 Then
                                 serialPort.Write("PFR1955.FILEC")
                                 closeComm()
@@ -984,8 +979,8 @@ Partial Public Class Form1
             If phoneItem.status.IndexOf("#SX") > -1 Then
 
                 Try
-                    m_iRet = CONAFileSystem.CONACloseFS(hFS)
-                    m_iRet = CONAFileSystem.CONAOpenFS(serialNumber, m_iTransportType, hFS, deviceID)
+                    ret = CONAFileSystem.CONACloseFS(hFS)
+                    ret = CONAFileSystem.CONAOpenFS(serialNumber, transportType, hFS, deviceID)
 
                     fi = New IO.FileInfo(path_netcasts & phoneItem.netcast & "\" & phoneItem.file_name)
 
@@ -993,7 +988,7 @@ Partial Public Class Form1
                     content.iSize = Marshal.SizeOf(GetType(CONADefinitions.CONAPI_FOLDER_CONTENT))
                     Marshal.StructureToPtr(content, lpContent, True)
 
-                    m_iRet = CONAFileSystem.CONAGetFolderInfo(hFS, 1, phone_drive, "\\", lpContent, Nothing)
+                    ret = CONAFileSystem.CONAGetFolderInfo(hFS, 1, phone_drive, "\\", lpContent, Nothing)
                     content = CType(Marshal.PtrToStructure(lpContent, GetType(CONADefinitions.CONAPI_FOLDER_CONTENT)), CONADefinitions.CONAPI_FOLDER_CONTENT)
                     fFolderInfo = CType(Marshal.PtrToStructure(content.pFolderInfo, GetType(CONADefinitions.CONAPI_FOLDER_INFO2)), CONADefinitions.CONAPI_FOLDER_INFO2)
 
@@ -1059,7 +1054,7 @@ Partial Public Class Form1
                 rc = CONAFileSystem.CONACreateFolder(hFS, phone_data_dir, "\\" & phone_drive)
                 rc = CONAFileSystem.CONACreateFolder(hFS, folderID, "\\" & phone_drive & "\" & phone_data_dir)
 
-                rc = -1
+                rc = ECONA_FAILED
 
                 If IO.File.Exists(path_netcasts & phoneItem.netcast & "\" & phoneItem.file_name) = True Then
 
@@ -1070,7 +1065,7 @@ Partial Public Class Form1
                     Catch
                     End Try
 
-                    If rc <> 0 Then
+                    If rc <> CONA_OK Then
                         If sync_canx > 0 Then
                             serialPort.Write("PFR1955.FILEC")
                             closeComm()
@@ -1153,34 +1148,34 @@ Partial Public Class Form1
 
                 Try
 
-                    line = IO.File.CreateText(path_data & new_netcasts)
+                    newWriter = IO.File.CreateText(path_data & new_netcasts)
 
-                    For Each crap In recs_ar_pc
-                        recs_ar = crap
+                    For Each pcRec In recs_ar_pc
+                        recs_ar = pcRec
                         If recs_ar.netcast.Equals(phoneItem.netcast) And recs_ar.title.Equals(phoneItem.title) And recs_ar.file_name.Equals(phoneItem.file_name) Then
 
-                            line.WriteLine(phoneItem.netcast)
-                            line.WriteLine(phoneItem.title)
-                            line.WriteLine(phoneItem.file_name)
-                            line.WriteLine(phoneItem.pub_date)
-                            line.WriteLine(phoneItem.status)
-                            line.WriteLine(phoneItem.duration)
+                            newWriter.WriteLine(phoneItem.netcast)
+                            newWriter.WriteLine(phoneItem.title)
+                            newWriter.WriteLine(phoneItem.file_name)
+                            newWriter.WriteLine(phoneItem.pub_date)
+                            newWriter.WriteLine(phoneItem.status)
+                            newWriter.WriteLine(phoneItem.duration)
                             check_dup = True
 
                         Else
-                            line.WriteLine(recs_ar.netcast)
-                            line.WriteLine(recs_ar.title)
-                            line.WriteLine(recs_ar.file_name)
-                            line.WriteLine(recs_ar.pub_date)
-                            line.WriteLine(recs_ar.status)
-                            line.WriteLine(recs_ar.duration)
+                            newWriter.WriteLine(recs_ar.netcast)
+                            newWriter.WriteLine(recs_ar.title)
+                            newWriter.WriteLine(recs_ar.file_name)
+                            newWriter.WriteLine(recs_ar.pub_date)
+                            newWriter.WriteLine(recs_ar.status)
+                            newWriter.WriteLine(recs_ar.duration)
                         End If
                     Next
-                    line.Close()
+                    newWriter.Close()
 
                 Catch ex As Exception
                     Try
-                        If line IsNot Nothing Then line.Close()
+                        If newWriter IsNot Nothing Then newWriter.Close()
                     Catch
                     End Try
 

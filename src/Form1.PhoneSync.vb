@@ -923,7 +923,7 @@ Partial Public Class Form1
                     rc = CONAFileSystem.CONACreateFolder(hFS, phone_data_dir, "\\" & phone_drive)
                     rc = CONAFileSystem.CONACreateFolder(hFS, folderID, "\\" & phone_drive & "\" & phone_data_dir)
 
-                    rc = ECONA_FAILED
+                    rc = -1
 
                     If IO.File.Exists(path_netcasts & phoneItem.netcast & "\" & phoneItem.file_name) = True Then
 
@@ -1054,7 +1054,7 @@ Partial Public Class Form1
                 rc = CONAFileSystem.CONACreateFolder(hFS, phone_data_dir, "\\" & phone_drive)
                 rc = CONAFileSystem.CONACreateFolder(hFS, folderID, "\\" & phone_drive & "\" & phone_data_dir)
 
-                rc = ECONA_FAILED
+                rc = -1
 
                 If IO.File.Exists(path_netcasts & phoneItem.netcast & "\" & phoneItem.file_name) = True Then
 

@@ -1,5 +1,4 @@
 Partial Public Class Form1
-    Inherits System.Windows.Forms.Form
 
     Private Sub Btn_x_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Btn_x.MouseEnter
         Btn_x.BackgroundImage = My.Resources.BtnX_1

@@ -1,5 +1,4 @@
 Partial Public Class Form1
-    Inherits System.Windows.Forms.Form
 
 #Region "fix date"
     Function FixDate(ByVal rawDate As String) As DateTime

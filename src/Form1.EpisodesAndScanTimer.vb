@@ -4,7 +4,6 @@ Imports System.IO
 Imports WMPLib
 
 Partial Public Class Form1
-    Inherits System.Windows.Forms.Form
 
     Private Sub PlayEpisodeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PlayEpisodeToolStripMenuItem.Click
 

@@ -2,7 +2,6 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 
 Partial Public Class Form1
-    Inherits System.Windows.Forms.Form
 
 #Region "Sync"
 

@@ -1,5 +1,4 @@
 Partial Class Form1
-    Inherits System.Windows.Forms.Form
 
 
     Private Sub btnGetNetcasts_DockChanged(ByVal sender As Object, ByVal e As System.EventArgs)

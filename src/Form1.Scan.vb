@@ -10,7 +10,6 @@ Imports System.Drawing.Imaging
 Imports System.Xml
 
 Partial Public Class Form1
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Scans one feed per call and downloads at most one new episode. Returns 1 when the downloaded

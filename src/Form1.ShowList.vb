@@ -3,7 +3,6 @@ Imports System.IO
 Imports System.IO.Ports
 
 Partial Public Class Form1
-    Inherits System.Windows.Forms.Form
 
 #Region " File/Archive procedures "
     ''' <summary>

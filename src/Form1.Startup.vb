@@ -5,7 +5,6 @@ Imports System.Windows.Forms
 Imports System.IO.Ports
 
 Partial Public Class Form1
-    Inherits System.Windows.Forms.Form
 
     Private WithEvents serialPort As IO.Ports.SerialPort
 

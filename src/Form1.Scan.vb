@@ -38,7 +38,6 @@ Partial Public Class Form1
 
         Dim archive_list As ArrayList
         Dim check_file_name As String
-        Dim text_item As String
         Dim temp_url_items As String = ""
 
         Dim dummy_items As Netcast_items
@@ -104,7 +103,6 @@ Partial Public Class Form1
         headers_copy = New ArrayList
         dummy_items = New Netcast_items
         file_extn = ""
-        text_item = ""
         aa_url = ""
         episode_found = False
         expected_size = 0
@@ -449,7 +447,6 @@ Partial Public Class Form1
             items_items_out.netcast = items_header.title
 
             episode_found = False
-            text_item = ""
             items_header.xml_type = "XML TYPE"
 
             Do While lock_list = True
@@ -620,8 +617,6 @@ Partial Public Class Form1
 
 
                 Catch ex As Exception
-                    text_item = ex.ToString
-                    text_item = ""
                 End Try
 
                 Application.DoEvents()

@@ -24,7 +24,6 @@ Partial Public Class Form1
         ' the file can pass their own copy.
         If d_alNetcast.Count = 0 Then
             Try
-                Dim TextLine As String
                 Dim objReader As System.IO.StreamReader
                 objReader = System.IO.File.OpenText(path_data & new_netcasts)
 
@@ -206,7 +205,6 @@ Partial Public Class Form1
     ''' completes and that file is not empty.
     ''' </summary>
     Function downloadFile(ByVal netcast As String, ByVal aa_url As String) As Boolean
-        Dim DestFile As String
         Dim webReq As System.Net.WebRequest
         Dim webResp As System.Net.WebResponse
         Dim theStream As System.IO.Stream
@@ -214,7 +212,6 @@ Partial Public Class Form1
         Dim progressBarMax As Long = 0
         Dim bytesRead As Integer = 0
         Dim readBuffer() As Byte = New Byte(20480) {}
-        Dim today_date As String
 
         Dim Space As String = ""
         Dim total_bytesRead As Long = 0
@@ -472,7 +469,6 @@ Partial Public Class Form1
         Dim do_uncast As Boolean = False
         Dim d_alNetcast As New ArrayList
         Dim cnt As Integer = 0
-        Dim a_items As Netcast_items
         Dim dropped_failed As Boolean = False
 
         If conn_ok Then
@@ -520,7 +516,6 @@ Partial Public Class Form1
 
         Dim objReader As System.IO.StreamReader = Nothing
         Try
-            Dim TextLine As String
             Dim cn_a_items As New Netcast_items
             objReader = System.IO.File.OpenText(path_data & new_netcasts)
 
